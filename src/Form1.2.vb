@@ -43,7 +43,7 @@ Partial Public Class Form1
     ''' Field initializers run in declaration order before the constructor body, so VID and PID must
     ''' stay above this line, and Me is passed before InitializeComponent has created any control.
     ''' </summary>
-    Dim usb As New USB(VID, PID, Me)
+    Public WithEvents usb As New USB(VID, PID, Me)
     Dim ts As New TimeSpan(Now.Ticks)
     Dim dlgMsg1 As New dlgMsg()
     Dim nIntentosGnral As Integer = 0
@@ -91,9 +91,9 @@ Partial Public Class Form1
     ''' <summary>
     ''' Sentinels: any first reading from 0 to 9999 replaces both limits.
     ''' </summary>
-    Dim maxValCmouseWheel As Integer = -1
-    Dim minValCmouseWheel As Integer = 10000
-    Dim progreso As New progress()
+    Public maxValCmouseWheel As Integer = -1
+    Public minValCmouseWheel As Integer = 10000
+    Public progreso As New progress()
     Dim iLastAntenna(6) As Integer
 
 

@@ -11,9 +11,6 @@ Imports System.Runtime.InteropServices
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Public Shared tblFr()()() As Decimal
-    Public Shared tblIniFin()() As Double
-
     'USB
     Public ReadOnly Property bIsConnected As Boolean
         Get

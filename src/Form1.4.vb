@@ -440,15 +440,15 @@ Partial Public Class Form1
                 End If
                 If i < vpbMem.Length Then
                     If ImageMemBand.Images.Count Then
-                        If state.get_memory(i) Is Nothing Then
+                        If state.memory(i) Is Nothing Then
                             vpbMem(i).Image = ImageMemBand.Images(0)
                         Else
                             vpbMem(i).Image = ImageMemBand.Images(1)
                         End If
                     End If
                 End If
-                If i < vtbTxtMem.Length AndAlso state IsNot Nothing AndAlso state.get_memory(i) IsNot Nothing Then
-                    vtbTxtMem(i).Text = state.get_memory(i).txt
+                If i < vtbTxtMem.Length AndAlso state IsNot Nothing AndAlso state.memory(i) IsNot Nothing Then
+                    vtbTxtMem(i).Text = state.memory(i).txt
                 ElseIf i < vtbTxtMem.Length AndAlso oldBand <> state.cur_iBand Then
                     vtbTxtMem(i).Text = ""
                 End If
@@ -561,7 +561,7 @@ Partial Public Class Form1
         End Try
     End Sub
 
-    Private Sub Step_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+    Private Sub Step_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles pbStep1.Paint, pbStep2.Paint, pbStep5.Paint, pbStep10.Paint
         '- - - - - - - - - - - - - - - - - - - - - - - - - - - - - - - - - - 
 
         Dim pb As PictureBox = DirectCast(sender, PictureBox)
@@ -701,12 +701,12 @@ Partial Public Class Form1
     ' 
     Public Function getPosFromCVal(ByVal CVal As Integer, Optional ByVal iBand As Integer = -1) As Integer
         Dim pos As Double = CDbl(scaleFin)
-        If state Is Nothing Then Return pos
+        If state Is Nothing AndAlso iBand = -1 Then Return pos
         If iBand = -1 Then iBand = state.cur_iBand
-        If state Is Nothing OrElse iBand = 0 Then Return pos
+        If iBand = 0 Then Return pos
         ' This is the inverse of CValFromMousePos: with the same numbers, CVal 750 gives 20 +
-        ' 250*250/500 = 145. The Double is rounded to Integer on return, and band 0 or a missing
-        ' state gives scaleFin.
+        ' 250*250/500 = 145. The Double is rounded to Integer on return, and band 0, or no band
+        ' with a missing state, gives scaleFin.
         pos = scaleIni + CDbl(((tblIniFin(iBand - 1)(0) - CVal) * scaleW) / tblIniFin(iBand - 1)(3))
         Return pos
     End Function

@@ -207,7 +207,6 @@ Partial Public Class Form1
         End Try
     End Sub
 
-    Delegate Sub delDSPall()
     Public Sub dspAll() 're-display frequency on dials and controls on keypress
         ' Static nesting counter: a dspAll reached while a redraw is in progress returns at once.
         Static bb As Integer = 0
@@ -490,7 +489,6 @@ Partial Public Class Form1
     End Sub
 
 
-    Delegate Sub delDeviceChange()
     Sub deviceChanged()
         Try
             dlg_Log.logfile(Nothing, "device change")

@@ -85,11 +85,11 @@ Partial Public Class Form1
             ' Parse errors are ignored. When that happens the band keeps its old state, but the
             ' four values below are still copied from the memory.
             Try
-                If state.get_memory(indice) Is Nothing Then
+                If state.memory(indice) Is Nothing Then
                     MsgBox("Please, first click inside the memory's textbox to recall.")
                     Exit Sub
                 End If
-                x = estadoBanda.parseEstadoBanda(state.get_memory(indice).ToString, state)
+                x = estadoBanda.parseEstadoBanda(state.memory(indice).ToString, state)
             Catch
             End Try
 
@@ -98,10 +98,10 @@ Partial Public Class Form1
             End If
 
             ' me aseguro que TODOS los parámetros de los bits WBPFW queden con los nuevos valores:
-            state.curState.setC(state.get_memory(indice).CVal, True)
-            state.curState.Ampl = state.get_memory(indice).Ampl
-            state.curState.Ant = state.get_memory(indice).Ant
-            state.curState.Att = state.get_memory(indice).Att
+            state.curState.setC(state.memory(indice).CVal, True)
+            state.curState.Ampl = state.memory(indice).Ampl
+            state.curState.Ant = state.memory(indice).Ant
+            state.curState.Att = state.memory(indice).Att
             tbMemDummy.Focus()
 
             dspAll()

@@ -28,8 +28,6 @@ Partial Public Class Form1
         Public progreso As progress
     End Class
 
-    Public WithEvents usb As USB
-
     Public Sub fileOpen(fs As System.IO.FileStream)
 
         Try

@@ -1,0 +1,13 @@
+#!/usr/bin/env bash
+# Builds everything, then runs the tests under Xvfb with the device stand-in (stubs/device.sh).
+set -e
+root=$(cd "$(dirname "$0")/.." && pwd)
+mkdir -p "$root/run"
+bash "$root/build.sh" > "$root/run/build.log" 2>&1 || { cat "$root/run/build.log"; exit 1; }
+export FENMELIN_ROOT=$root MONO_IOMAP=all PORT=/dev/ttyACM7
+export MONO_REGISTRY_PATH=$root/run/test-registry DEVICE_DIR=$root/run/test-device
+export LD_PRELOAD=$root/stubs/libptyioctl.so LD_LIBRARY_PATH=$root/src/bin/Release/net48
+rm -rf "$MONO_REGISTRY_PATH" "$DEVICE_DIR"
+mkdir -p "$DEVICE_DIR"
+cd "$root/tests/bin/Release/net48"
+xvfb-run -a -s "-screen 0 1024x768x24" mono "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net452/xunit.console.exe" Tests.dll -parallel none -noappdomain "$@"

@@ -106,7 +106,10 @@ Public Class USB
         If Not IsOpen Then Return 0
         Try
             Do While n < buf.Length
-                n += port.Read(buf, n, buf.Length - n)
+                Dim r As Integer = port.Read(buf, n, buf.Length - n)
+                ' A port that gives nothing before its timeout is a pty or device that hung up.
+                If r = 0 Then Throw New IO.IOException("The device went away.")
+                n += r
             Loop
         Catch ex As TimeoutException
         Catch ex As Exception

@@ -12,19 +12,20 @@ Public Class App
     Public Shared ReadOnly Port As String = Environment.GetEnvironmentVariable("PORT")
     Private Shared pump As Control
     Private Shared device As Process
+    Private Shared uiThread As Thread
 
     Public Sub New()
         StartDevice()
         Dim ready As New ManualResetEvent(False)
-        Dim t As New Thread(Sub()
+        uiThread = New Thread(Sub()
                                 pump = New Control()
                                 Dim h As IntPtr = pump.Handle
                                 ready.Set()
                                 Application.Run()
                             End Sub)
-        t.SetApartmentState(ApartmentState.STA)
-        t.IsBackground = True
-        t.Start()
+        uiThread.SetApartmentState(ApartmentState.STA)
+        uiThread.IsBackground = True
+        uiThread.Start()
         ready.WaitOne()
         OpenForm()
     End Sub
@@ -124,7 +125,7 @@ Public Class App
                                  For Each w As Form In Application.OpenForms.Cast(Of Form).ToList()
                                      If Not w.Modal Then Continue For
                                      Dim fi As FieldInfo = w.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-                                     If fi IsNot Nothing Then texts.Add(CStr(fi.GetValue(w)))
+                                     texts.Add(If(fi Is Nothing, w.GetType().Name, CStr(fi.GetValue(w))))
                                      w.DialogResult = If(fi Is Nothing, DialogResult.OK, result)
                                  Next
                              End Sub)
@@ -145,6 +146,12 @@ Public Class App
         Return o.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(o)
     End Function
 
+    Public Shared ReadOnly Property LogText As String
+        Get
+            Return File.ReadAllText(CStr(GetType(dlg_Log).GetField("path", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)))
+        End Get
+    End Property
+
     ''' <summary>
     ''' A click on a panel button as the mouse gives it: down, then up.
     ''' </summary>
@@ -161,7 +168,12 @@ Public Class App
         Call_(F, "Form1_KeyDown", F, New KeyEventArgs(k))
     End Sub
 
+    ''' <summary>
+    ''' Ends the UI thread before the runner exits: a thread aborted inside a paint never ends.
+    ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
+        UI(Sub() Application.ExitThread())
+        uiThread.Join(10000)
         Try
             device.Kill()
         Catch

@@ -1,0 +1,46 @@
+''' <summary>
+''' Job 20: the keys that move the highlight and press what it shows.
+''' </summary>
+<Collection("app")>
+Public Class KeyboardTests
+
+    <Fact>
+    Public Sub Tab_moves_the_highlight_and_Enter_presses_that_button()
+        App.Press(App.F.pbBandA)
+        Form1.curTab = 0
+        App.Key(Keys.Tab)
+        App.Key(Keys.Tab)
+        App.Key(Keys.Tab)
+        Assert.Equal(3, Form1.curTab)
+        ' Band B's button (tab position 3) is drawn with the highlight's border; band C's is not.
+        Assert.Equal(Color.Yellow.ToArgb(), App.UI(Function() DirectCast(App.F.pbBandB.Image, Bitmap).GetPixel(1, 1).ToArgb()))
+        Assert.NotEqual(Color.Yellow.ToArgb(), App.UI(Function() DirectCast(App.F.pbBandC.Image, Bitmap).GetPixel(1, 1).ToArgb()))
+        App.ClearLog()
+        Thread.Sleep(250)
+        App.Key(Keys.Enter)
+        Assert.True(App.Received("BN2;"))
+        Assert.Equal(2, App.UI(Function() App.F.state.cur_iBand))
+        Form1.curTab = 0
+        App.UI(Sub() App.F.dspAll())
+    End Sub
+
+    <Fact>
+    Public Sub Down_cycles_Clear_Store_Recall_Escape_stops_a_walk_and_Alt_Space_toggles_the_border()
+        App.Press(App.F.pbBandC)
+        Form1.curTab2 = 0
+        Dim seen As New List(Of Integer)
+        For i As Integer = 1 To 4
+            App.Key(Keys.Down)
+            seen.Add(Form1.curTab2)
+        Next
+        Assert.Equal({20, 21, 22, 0}, seen.ToArray())
+        App.Key(Keys.Escape)
+        Assert.True(Form1.bStopPaso_x_1)
+        Assert.True(estadoBanda.setCobj1.bCancel)
+        Form1.bStopPaso_x_1 = False
+        App.Key(Keys.Space Or Keys.Alt)
+        Assert.Equal(FormBorderStyle.FixedDialog, App.UI(Function() App.F.FormBorderStyle))
+        App.Key(Keys.Space Or Keys.Alt)
+        Assert.Equal(FormBorderStyle.None, App.UI(Function() App.F.FormBorderStyle))
+    End Sub
+End Class

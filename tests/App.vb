@@ -111,10 +111,12 @@ Public Class App
     End Function
 
     ''' <summary>
-    ''' Starts a on the UI thread and answers the modal windows it opens (message boxes first), with
-    ''' result, until it returns; gives back the texts of the message boxes.
+    ''' Starts a on the UI thread and answers the modal windows it opens, the message boxes with the
+    ''' given results in turn (OK past them), until it returns; gives back what each window said (a
+    ''' message box's text, another window's type name).
     ''' </summary>
-    Public Shared Function Answering(a As Action, Optional result As DialogResult = DialogResult.OK, Optional ms As Integer = 60000) As List(Of String)
+    Public Shared Function Answering(a As Action, ParamArray results As DialogResult()) As List(Of String)
+        Const ms As Integer = 120000
         Dim texts As New List(Of String)
         Dim done As IAsyncResult = pump.BeginInvoke(a)
         Dim t0 As Date = Now
@@ -126,7 +128,7 @@ Public Class App
                                      If Not w.Modal Then Continue For
                                      Dim fi As FieldInfo = w.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                                      texts.Add(If(fi Is Nothing, w.GetType().Name, CStr(fi.GetValue(w))))
-                                     w.DialogResult = If(fi Is Nothing, DialogResult.OK, result)
+                                     w.DialogResult = If(fi Is Nothing OrElse results.Length = 0, DialogResult.OK, results(Math.Min(texts.Count - 1, results.Length - 1)))
                                  Next
                              End Sub)
         Loop

@@ -79,6 +79,7 @@ Partial Public Class Form1
                 End If
                 If firstErrorMsg = "" And linMsg <> "" Then firstErrorMsg = linMsg
             Next m
+            If firstErrorMsg = "" Then firstErrorMsg = linMsg
 
             If firstErrorMsg <> "" Then
                 dlg_Log.logfile(Nothing, firstErrorMsg)

@@ -333,7 +333,7 @@ Public Class Tablas
             ' Read-back: each word is requested with command 1 plus the address and arrives as
             ' 2 bytes, high first.
             Dim val(1) As Byte
-            pos = New Byte() {0, initialPosPIC + nTabla, 0}
+            pos = New Byte() {0, initialPosPIC, 0}
             If bTrace Then Trace.WriteLine("")
             nEl = 6 * maxNLn
             For nTabla = 0 To 5

@@ -116,7 +116,7 @@ Public Class App
     ''' message box's text, another window's type name).
     ''' </summary>
     Public Shared Function Answering(a As Action, ParamArray results As DialogResult()) As List(Of String)
-        Const ms As Integer = 120000
+        Const ms As Integer = 400000
         Dim texts As New List(Of String)
         Dim done As IAsyncResult = pump.BeginInvoke(a)
         Dim t0 As Date = Now

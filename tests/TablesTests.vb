@@ -1,0 +1,113 @@
+Imports System.Globalization
+
+''' <summary>
+''' Jobs 9, 10, 11 and 16: set frequency, I2C address, write tables, send CAT command.
+''' </summary>
+<Collection("app")>
+Public Class TablesTests
+
+    Private Shared Function Band() As Integer
+        Return App.UI(Function() App.F.state.cur_iBand)
+    End Function
+
+    Private Shared Function CVal() As Integer
+        Return App.UI(Function() App.F.state.curState.CVal)
+    End Function
+
+    Private Shared Sub SetFr(kHz As Double)
+        App.UI(Sub() App.F.SetFrOLD(kHz))
+    End Sub
+
+    <Fact>
+    Public Sub Write_tables_stores_the_six_tables_page_by_page()
+        Dim said As List(Of String) = App.Answering(Sub() App.F.grabarTablas(), DialogResult.Yes, DialogResult.OK)
+        Assert.Contains("Write tables succeeded.", said)
+        Dim m As Byte() = App.Memory()
+        For k As Integer = 0 To 5
+            Dim page(255) As Byte, i As Integer = 0
+            For Each l As String In File.ReadAllLines(Path.Combine(App.Root, "src", "tables", "table_BAND_" & Chr(65 + k) & ".txt"))
+                Dim p As String() = l.Split(ControlChars.Tab)
+                Dim c As Integer = Integer.Parse(p(0)), f As Integer = CInt(Math.Floor(Double.Parse(p(1), CultureInfo.InvariantCulture) * 1000))
+                page(4 * i) = CByte(c >> 8) : page(4 * i + 1) = CByte(c And 255)
+                page(4 * i + 2) = CByte(f >> 8) : page(4 * i + 3) = CByte(f And 255)
+                i += 1
+            Next
+            Assert.Equal(page, m.Skip((120 + k) * 256).Take(256).ToArray())
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub Table_lines_need_a_TAB_and_two_numbers_or_are_skipped()
+        File.WriteAllText(Path.Combine("tables", "parse_case.txt"), "500" & vbTab & "1.5" & vbCrLf & vbCrLf & "400 2.0" & vbCrLf &
+                          "300" & vbTab & "x" & vbCrLf & "200" & vbTab & "2.5" & vbCrLf)
+        Dim t As Tablas = App.UI(Function() New Tablas(App.F, 120))
+        Assert.True(CBool(App.Call_(t, "open_and_getTable", 0, "parse_case.txt")))
+        Assert.Equal({500US, 200US, 0US}, DirectCast(App.Field(t, "C"), UInt16()())(0).Take(3).ToArray())
+        Assert.Equal({1500US, 2500US, 0US}, DirectCast(App.Field(t, "Fr"), UInt16()())(0).Take(3).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub I2C_address_is_read_and_only_a_changed_one_is_sent()
+        Dim reply As String = App.UI(Function() App.F.state.cat1.I2CAddress(" "))
+        Assert.Equal("I2C5;", reply)
+        App.ClearLog()
+        For Each typed As String In {Nothing, "7"}
+            App.UI(Sub()
+                       Dim d As New dlg_I2C_Addresses()
+                       d.bDspMsg = False
+                       d.setAddresses(reply, App.F)
+                       d.bDspMsg = True
+                       Assert.Equal("5", d.tbAddress.Text)
+                       d.Show()
+                       If typed IsNot Nothing Then d.tbAddress.Text = typed
+                       d.OK_Button.PerformClick()
+                   End Sub)
+        Next
+        Assert.True(App.Received("I2C7;"))
+        Assert.Equal({"I2C7;"}, App.Commands().ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub Send_CAT_command_shows_a_querys_answer_and_carries_out_a_setting()
+        Dim said As List(Of String) = App.Answering(Sub() App.F.state.cat1.sendStringCmd("fa;", False))
+        Assert.Matches("^Response: FA\d{11};$", said.Single())
+        App.ClearLog()
+        App.UI(Sub() App.F.state.cat1.sendStringCmd("BN3"))
+        Assert.True(App.Received("BN3;"))
+    End Sub
+
+    <Fact>
+    Public Sub sendStringCmd_takes_settings_and_BU_BD_and_ignores_what_does_not_parse()
+        App.ClearLog()
+        App.UI(Sub()
+                   For Each c As String In {"cp12x", "zz1", "fa7000000", "BU", "BD;", "BUX"}
+                       App.F.state.cat1.sendStringCmd(c)
+                   Next
+               End Sub)
+        Assert.True(App.Received("BD;"))
+        Assert.Equal({"FA00007000000;", "BU;", "BD;"}, App.Commands().ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub Set_frequency_puts_the_panel_on_the_band_and_capacitor_of_the_tables()
+        App.ClearLog()
+        SetFr(7100)
+        Assert.Equal(3, Band())
+        Assert.True(App.Received("CP" & CVal().ToString("000") & ";"))
+        Assert.Contains("BN3;", App.Commands())
+        Dim shown As String = App.UI(Function() App.F.getFr(CVal(), 3))
+        Assert.InRange(Double.Parse(shown.Split(" "c)(0), CultureInfo.InvariantCulture), 7.09, 7.11)
+        Assert.Equal("7.100 MHz", App.UI(Function() App.F.lblFr.Text))
+    End Sub
+
+    <Fact>
+    Public Sub Set_frequency_takes_a_bands_top_edge_in_that_band_and_past_all_bands_the_last()
+        SetFr(3000)
+        Assert.Equal(1, Band())
+        SetFr(3001)
+        Assert.Equal(2, Band())
+        SetFr(60000)
+        Assert.Equal(6, Band())
+        Assert.Equal(0, CVal())
+    End Sub
+End Class

@@ -47,6 +47,14 @@ Public Class App
         End Get
     End Property
 
+    Public Shared Function Band() As Integer
+        Return UI(Function() F.state.cur_iBand)
+    End Function
+
+    Public Shared Function CVal() As Integer
+        Return UI(Function() F.state.curState.CVal)
+    End Function
+
     ''' <summary>
     ''' Shows the front panel (Form1_Load) and waits out the device status window.
     ''' </summary>

@@ -5,17 +5,9 @@
 <Collection("app")>
 Public Class PanelTests
 
-    Private Shared Function Band() As Integer
-        Return App.UI(Function() App.F.state.cur_iBand)
-    End Function
-
-    Private Shared Function CVal() As Integer
-        Return App.UI(Function() App.F.state.curState.CVal)
-    End Function
-
     Private Shared Sub ToBand(pb As PictureBox)
         App.Press(pb)
-        App.WaitFor(Function() Band() = Array.IndexOf(App.UI(Function() App.F.vpbBands), pb), 3000)
+        App.WaitFor(Function() App.Band() = Array.IndexOf(App.UI(Function() App.F.vpbBands), pb), 3000)
     End Sub
 
     <Fact>
@@ -27,8 +19,8 @@ Public Class PanelTests
         Dim c As List(Of String) = App.Commands()
         Assert.Equal("BN3;", c(0))
         Assert.StartsWith("RA", c(1))
-        Assert.True(c.IndexOf("CP" & CVal().ToString("000") & ";") > 1)
-        Assert.Equal(3, Band())
+        Assert.True(c.IndexOf("CP" & App.CVal().ToString("000") & ";") > 1)
+        Assert.Equal(3, App.Band())
         Assert.Equal(App.F.pbBandC.Left + 7, App.UI(Function() App.F.pbLedBand.Left))
     End Sub
 
@@ -79,7 +71,7 @@ Public Class PanelTests
         Dim fr As String = App.UI(Function() App.F.getFr(300, 3))
         App.ClearLog()
         App.Key(Keys.Right)
-        Assert.Equal(295, CVal())
+        Assert.Equal(295, App.CVal())
         Assert.True(App.Received("CP295;"))
         App.Call_(App.F, "Form1_MouseWheel", App.F, New MouseEventArgs(MouseButtons.None, 0, 0, 0, 120))
         App.Key(Keys.Left)
@@ -97,7 +89,7 @@ Public Class PanelTests
         Dim expected As Integer = CInt(App.UI(Function() App.F.CValFromMousePos(400)))
         App.ClearLog()
         App.Call_(App.F.Panel1, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, 400, 50, 0))
-        Assert.Equal(expected, CVal())
+        Assert.Equal(expected, App.CVal())
         Assert.True(App.Received("CP" & expected.ToString("000") & ";"))
     End Sub
 
@@ -124,13 +116,13 @@ Public Class PanelTests
         Try
             Assert.True(App.WaitFor(Function() Form1.bPTT, 5000))
             ' The panel follows the device into By-Pass and locks; nothing is sent for it.
-            Assert.Equal(0, Band())
+            Assert.Equal(0, App.Band())
             Assert.False(App.UI(Function() App.F.pbBandA.Enabled))
         Finally
             File.Delete(Path.Combine(App.DeviceDir, "ptt"))
         End Try
         Assert.True(App.WaitFor(Function() Not Form1.bPTT, 5000))
-        Assert.Equal(4, Band())
+        Assert.Equal(4, App.Band())
         Assert.True(App.UI(Function() App.F.pbBandA.Enabled))
     End Sub
 End Class

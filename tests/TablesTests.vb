@@ -6,14 +6,6 @@ Imports System.Globalization
 <Collection("app")>
 Public Class TablesTests
 
-    Private Shared Function Band() As Integer
-        Return App.UI(Function() App.F.state.cur_iBand)
-    End Function
-
-    Private Shared Function CVal() As Integer
-        Return App.UI(Function() App.F.state.curState.CVal)
-    End Function
-
     Private Shared Sub SetFr(kHz As Double)
         App.UI(Sub() App.F.SetFrOLD(kHz))
     End Sub
@@ -92,10 +84,10 @@ Public Class TablesTests
     Public Sub Set_frequency_puts_the_panel_on_the_band_and_capacitor_of_the_tables()
         App.ClearLog()
         SetFr(7100)
-        Assert.Equal(3, Band())
-        Assert.True(App.Received("CP" & CVal().ToString("000") & ";"))
+        Assert.Equal(3, App.Band())
+        Assert.True(App.Received("CP" & App.CVal().ToString("000") & ";"))
         Assert.Contains("BN3;", App.Commands())
-        Dim shown As String = App.UI(Function() App.F.getFr(CVal(), 3))
+        Dim shown As String = App.UI(Function() App.F.getFr(App.CVal(), 3))
         Assert.InRange(Double.Parse(shown.Split(" "c)(0), CultureInfo.InvariantCulture), 7.09, 7.11)
         Assert.Equal("7.100 MHz", App.UI(Function() App.F.lblFr.Text))
     End Sub
@@ -103,11 +95,11 @@ Public Class TablesTests
     <Fact>
     Public Sub Set_frequency_takes_a_bands_top_edge_in_that_band_and_past_all_bands_the_last()
         SetFr(3000)
-        Assert.Equal(1, Band())
+        Assert.Equal(1, App.Band())
         SetFr(3001)
-        Assert.Equal(2, Band())
+        Assert.Equal(2, App.Band())
         SetFr(60000)
-        Assert.Equal(6, Band())
-        Assert.Equal(0, CVal())
+        Assert.Equal(6, App.Band())
+        Assert.Equal(0, App.CVal())
     End Sub
 End Class

@@ -10,4 +10,9 @@ export LD_PRELOAD=$root/stubs/libptyioctl.so LD_LIBRARY_PATH=$root/src/bin/Relea
 rm -rf "$MONO_REGISTRY_PATH" "$DEVICE_DIR"
 mkdir -p "$DEVICE_DIR"
 cd "$root/tests/bin/Release/net48"
-xvfb-run -a -s "-screen 0 1024x768x24" mono "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net452/xunit.console.exe" Tests.dll -parallel none -noappdomain "$@"
+xvfb-run -a -s "-screen 0 1024x768x24" mono "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net452/xunit.console.exe" Tests.dll -parallel none -noappdomain "$@" | tee "$root/run/tests.out"
+status=${PIPESTATUS[0]}
+# The runner's totals as the plain closing line: N passed, N failed.
+sed -n 's/.*Total: \([0-9]*\), Errors: \([0-9]*\), Failed: \([0-9]*\), Skipped: \([0-9]*\).*/\1 \2 \3 \4/p' "$root/run/tests.out" |
+    while read -r total errors failed skipped; do echo "$((total - errors - failed - skipped)) passed, $((errors + failed)) failed"; done
+exit "$status"

@@ -96,6 +96,18 @@ Module Device
         File.WriteAllBytes(Path.Combine(dir, "memory.bin"), mem)
     End Sub
 
+    ' Stores the next 64 bytes received from address a on.
+    Sub takeBlock(a As Integer)
+        For i As Integer = 0 To 63
+            mem((a + i) And &HFFFF) = readByte()
+        Next
+    End Sub
+
+    ' Answers the two bytes stored at address a.
+    Sub sendWord(a As Integer)
+        send(mem(a), mem((a + 1) And &HFFFF))
+    End Sub
+
     ' The table writer: 2 + address sets it (answer 2), 3 + address takes 64 bytes (answer 33),
     ' 1 + address answers the two bytes there, 12 ends.
     Sub tables()
@@ -104,15 +116,13 @@ Module Device
             Select Case c
                 Case 1
                     Dim a As Integer = readAddress()
-                    send(mem(a), mem((a + 1) And &HFFFF))
+                    sendWord(a)
                 Case 2
                     readAddress()
                     send(2)
                 Case 3
                     Dim a As Integer = readAddress()
-                    For i As Integer = 0 To 63
-                        mem((a + i) And &HFFFF) = readByte()
-                    Next
+                    takeBlock(a)
                     send(33)
                 Case 12
                     saveMemory()
@@ -136,12 +146,10 @@ Module Device
                     Next
                     send(2)
                 Case 9
-                    For i As Integer = 0 To 63
-                        mem((a + i) And &HFFFF) = readByte()
-                    Next
+                    takeBlock(a)
                     send(&H21)
                 Case 7
-                    send(mem(a), mem((a + 1) And &HFFFF))
+                    sendWord(a)
                 Case &H14
                     saveMemory()
                     log("end of update")

@@ -4,8 +4,9 @@ Partial Public Class Form1
     Inherits Form
 
     Public Sub dspDialFrm()
+        Static oldTunningBand As Integer = -1
         Try
-            If oldTunningValue = state.curState.CVal Then Exit Sub
+            If oldTunningValue = state.curState.CVal AndAlso oldTunningBand = state.cur_iBand Then Exit Sub
             If Not bStopPaso_x_1 Then
                 Dim sngPos() As Single = {getPosFromCVal(oldTunningValue), getPosFromCVal(state.curState.CVal)}
                 Dim recA As Rectangle = New Rectangle(CInt(sngPos(0)), 0, 7, Panel1.Height)
@@ -32,6 +33,7 @@ Partial Public Class Form1
             ' This is stored even when redrawing is suppressed, so the next call compares against
             ' the value actually reached.
             oldTunningValue = state.curState.CVal
+            oldTunningBand = state.cur_iBand
         Catch ex As Exception
         End Try
     End Sub

@@ -285,8 +285,8 @@ Partial Public Class Form1
                         End Select
                         ' 8 + 4 + 2 + 1 + 5 + i gives 20, 21 and 22 for Clear, Store and Recall,
                         ' the values tbMem1_KeyDown tests in curTab2.
-                        bmpBtnMemOFF(i) = Images.textToImage(strBmp, pbBandA.Height, pbBandA.Width, My.Resources.Boton_COMUN_OFF, by + bcp, 7, bcx + 4 + 2 + 1 + 5 + i, curTab)
-                        bmpBtnMemON(i) = Images.textToImage(strBmp, pbBandA.Height, pbBandA.Width, My.Resources.Boton_COMUN_ON, by + bcp, 7, bcx + 4 + 2 + 1 + 5 + i, curTab)
+                        bmpBtnMemOFF(i) = Images.textToImage(strBmp, pbBandA.Height, pbBandA.Width, My.Resources.Boton_COMUN_OFF, by + bcp, 7, bcx + 4 + 2 + 1 + 5 + i, curTab2)
+                        bmpBtnMemON(i) = Images.textToImage(strBmp, pbBandA.Height, pbBandA.Width, My.Resources.Boton_COMUN_ON, by + bcp, 7, bcx + 4 + 2 + 1 + 5 + i, curTab2)
 
                         Select Case i
                             Case 0

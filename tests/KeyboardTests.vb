@@ -24,16 +24,33 @@ Public Class KeyboardTests
         App.UI(Sub() App.F.dspAll())
     End Sub
 
+    Private Shared Function Lit(pb As PictureBox) As Boolean
+        Return App.UI(Function() DirectCast(pb.Image, Bitmap).GetPixel(1, 1).ToArgb()) = Color.Yellow.ToArgb()
+    End Function
+
     <Fact>
     Public Sub Down_cycles_Clear_Store_Recall_Escape_stops_a_walk_and_Alt_Space_toggles_the_border()
         App.Press(App.F.pbBandC)
         Form1.curTab2 = 0
+        Dim box As AlphaBlendTextboxVB = DirectCast(App.Field(App.F, "vtbTxtMem"), AlphaBlendTextboxVB())(3)
+        Dim text As String = "kb" & Now.Ticks
         Dim seen As New List(Of Integer)
         For i As Integer = 1 To 4
-            App.Key(Keys.Down)
+            App.Call_(App.F, "tbMem1_KeyDown", box, New KeyEventArgs(Keys.Down))
             seen.Add(Form1.curTab2)
+            If i = 2 Then
+                ' Store (21) is drawn with the highlight, Clear and Recall are not; Enter presses Store.
+                Assert.Equal({False, True, False}, {Lit(App.F.pbClear), Lit(App.F.pbStore), Lit(App.F.pbRecall)})
+                App.UI(Sub()
+                           box.Focus()
+                           box.Text = text
+                       End Sub)
+                App.Call_(App.F, "tbMem1_KeyDown", box, New KeyEventArgs(Keys.Enter))
+                Assert.Equal(text, App.UI(Function() App.F.state.memory(3).txt))
+            End If
         Next
         Assert.Equal({20, 21, 22, 0}, seen.ToArray())
+        Assert.False(Lit(App.F.pbStore))
         App.Key(Keys.Escape)
         Assert.True(Form1.bStopPaso_x_1)
         Assert.True(estadoBanda.setCobj1.bCancel)

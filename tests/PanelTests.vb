@@ -12,7 +12,12 @@ Public Class PanelTests
 
     <Fact>
     Public Sub Band_button_sends_BN_then_the_bands_attenuator_capacitor_and_antenna()
+        ToBand(App.F.pbBandC)
+        Dim cC As Integer = App.CVal()
         ToBand(App.F.pbBandA)
+        App.Call_(App.F, "pbStep_Click", App.F.pbStep10, EventArgs.Empty)
+        App.UI(Sub() App.F.state.curState.setC(cC, True))
+        Dim frA As Bitmap = App.UI(Function() App.F.bmpFr)
         App.ClearLog()
         App.Press(App.F.pbBandC)
         Assert.True(App.Received("AN1;"))
@@ -22,6 +27,12 @@ Public Class PanelTests
         Assert.True(c.IndexOf("CP" & App.CVal().ToString("000") & ";") > 1)
         Assert.Equal(3, App.Band())
         Assert.Equal(App.F.pbBandC.Left + 7, App.UI(Function() App.F.pbLedBand.Left))
+        ' At the same capacitor, the read-out is redrawn with band C's frequency.
+        Assert.Equal(cC, App.CVal())
+        Assert.True(App.UI(Function()
+                               Dim frC As Bitmap = App.F.bmpFr
+                               Return Enumerable.Range(0, frC.Width * frC.Height).Any(Function(p) frC.GetPixel(p Mod frC.Width, p \ frC.Width) <> frA.GetPixel(p Mod frC.Width, p \ frC.Width))
+                           End Function))
     End Sub
 
     <Fact>

@@ -71,6 +71,8 @@ Public Class WindowTests
     <Fact>
     Public Sub Minimize_runs_and_a_drag_on_the_top_strip_moves_the_window()
         App.Call_(App.F, "btnMinimize_Click", App.F.btnMinimize, EventArgs.Empty)
+        ' Set once user32's ShowWindow has returned.
+        Assert.Equal(FormBorderStyle.Fixed3D, App.UI(Function() App.F.FormBorderStyle))
         App.UI(Sub() App.F.WindowState = FormWindowState.Normal)
         Dim was As Point = App.UI(Function() App.F.DesktopLocation)
         App.UI(Sub()

@@ -26,9 +26,9 @@ Public Class RemoteClient
             .ScrollBars = ScrollBars.Both, .Anchor = AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right}
         btnConnect = New Button With {.Text = "Connect", .Location = New Point(94, 213), .Size = New Size(95, 27),
             .Anchor = AnchorStyles.Bottom Or AnchorStyles.Left}
+        ClientSize = New Size(408, 248)
         Controls.AddRange(New Control() {btnConnect, tbMsg, tbPortNum, Label2, tbAddress, Label1})
         Font = New Font("Arial", 11.25!, FontStyle.Regular, GraphicsUnit.Point, CType(0, Byte))
-        ClientSize = New Size(408, 248)
         Text = "RENREVEL Preselector Network Remote Client"
     End Sub
 

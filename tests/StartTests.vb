@@ -31,7 +31,8 @@ Public Class WindowTests
         Finally
             App.StartDevice()
         End Try
-        App.UI(Sub() App.F.deviceChanged())
+        ' WM_DEVICECHANGE, as Windows tells of a device.
+        App.Call_(App.F, "WndProc", Message.Create(IntPtr.Zero, &H219, IntPtr.Zero, IntPtr.Zero))
         Assert.True(App.UI(Function() App.F.bIsConnected))
         Assert.Equal("attached.", App.UI(Function() App.F.frm4.lbltxt))
         Thread.Sleep(2500)

@@ -163,6 +163,23 @@ Public Class App
     End Property
 
     ''' <summary>
+    ''' Memory box i of the current band.
+    ''' </summary>
+    Public Shared Function Box(i As Integer) As AlphaBlendTextboxVB
+        Return DirectCast(Field(F, "vtbTxtMem"), AlphaBlendTextboxVB())(i)
+    End Function
+
+    ''' <summary>
+    ''' Focuses memory box i and types the text into it.
+    ''' </summary>
+    Public Shared Sub Type(i As Integer, text As String)
+        UI(Sub()
+               Box(i).Focus()
+               Box(i).Text = text
+           End Sub)
+    End Sub
+
+    ''' <summary>
     ''' A click on a panel button as the mouse gives it: down, then up.
     ''' </summary>
     Public Shared Sub Press(pb As PictureBox)

@@ -4,6 +4,13 @@
 <Collection("app")>
 Public Class KeyboardTests
 
+    ''' <summary>
+    ''' Whether the button is drawn with the highlight's border.
+    ''' </summary>
+    Private Shared Function Lit(pb As PictureBox) As Boolean
+        Return App.UI(Function() DirectCast(pb.Image, Bitmap).GetPixel(1, 1).ToArgb()) = Color.Yellow.ToArgb()
+    End Function
+
     <Fact>
     Public Sub Tab_moves_the_highlight_and_Enter_presses_that_button()
         App.Press(App.F.pbBandA)
@@ -13,8 +20,8 @@ Public Class KeyboardTests
         App.Key(Keys.Tab)
         Assert.Equal(3, Form1.curTab)
         ' Band B's button (tab position 3) is drawn with the highlight's border; band C's is not.
-        Assert.Equal(Color.Yellow.ToArgb(), App.UI(Function() DirectCast(App.F.pbBandB.Image, Bitmap).GetPixel(1, 1).ToArgb()))
-        Assert.NotEqual(Color.Yellow.ToArgb(), App.UI(Function() DirectCast(App.F.pbBandC.Image, Bitmap).GetPixel(1, 1).ToArgb()))
+        Assert.True(Lit(App.F.pbBandB))
+        Assert.False(Lit(App.F.pbBandC))
         App.ClearLog()
         Thread.Sleep(250)
         App.Key(Keys.Enter)
@@ -24,28 +31,20 @@ Public Class KeyboardTests
         App.UI(Sub() App.F.dspAll())
     End Sub
 
-    Private Shared Function Lit(pb As PictureBox) As Boolean
-        Return App.UI(Function() DirectCast(pb.Image, Bitmap).GetPixel(1, 1).ToArgb()) = Color.Yellow.ToArgb()
-    End Function
-
     <Fact>
     Public Sub Down_cycles_Clear_Store_Recall_Escape_stops_a_walk_and_Alt_Space_toggles_the_border()
         App.Press(App.F.pbBandC)
         Form1.curTab2 = 0
-        Dim box As AlphaBlendTextboxVB = DirectCast(App.Field(App.F, "vtbTxtMem"), AlphaBlendTextboxVB())(3)
         Dim text As String = "kb" & Now.Ticks
         Dim seen As New List(Of Integer)
         For i As Integer = 1 To 4
-            App.Call_(App.F, "tbMem1_KeyDown", box, New KeyEventArgs(Keys.Down))
+            App.Call_(App.F, "tbMem1_KeyDown", App.Box(3), New KeyEventArgs(Keys.Down))
             seen.Add(Form1.curTab2)
             If i = 2 Then
                 ' Store (21) is drawn with the highlight, Clear and Recall are not; Enter presses Store.
                 Assert.Equal({False, True, False}, {Lit(App.F.pbClear), Lit(App.F.pbStore), Lit(App.F.pbRecall)})
-                App.UI(Sub()
-                           box.Focus()
-                           box.Text = text
-                       End Sub)
-                App.Call_(App.F, "tbMem1_KeyDown", box, New KeyEventArgs(Keys.Enter))
+                App.Type(3, text)
+                App.Call_(App.F, "tbMem1_KeyDown", App.Box(3), New KeyEventArgs(Keys.Enter))
                 Assert.Equal(text, App.UI(Function() App.F.state.memory(3).txt))
             End If
         Next

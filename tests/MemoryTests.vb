@@ -4,42 +4,31 @@
 <Collection("app")>
 Public Class MemoryTests
 
-    Private Shared Function Box(i As Integer) As AlphaBlendTextboxVB
-        Return DirectCast(App.Field(App.F, "vtbTxtMem"), AlphaBlendTextboxVB())(i)
-    End Function
-
-    Private Shared Sub Type(i As Integer, text As String)
-        App.UI(Sub()
-                   Box(i).Focus()
-                   Box(i).Text = text
-               End Sub)
-    End Sub
-
     <Fact>
     Public Sub Store_Recall_and_Clear_act_on_the_focused_box()
         App.Press(App.F.pbBandB)
         App.UI(Sub() App.F.state.curState.setC(200, True))
-        Type(1, "forty")
+        App.Type(1, "forty")
         App.Call_(App.F, "pbStore_Click", App.F.pbStore, EventArgs.Empty)
         Assert.Equal("forty", App.UI(Function() App.F.state.memory(1).txt))
         Assert.Equal(200, App.UI(Function() App.F.state.memory(1).CVal))
         Assert.Null(App.UI(Function() App.F.state.memory(2)))
         App.UI(Sub() App.F.state.curState.setC(100, True))
         App.ClearLog()
-        App.UI(Sub() Box(1).Focus())
+        App.UI(Sub() App.Box(1).Focus())
         App.Call_(App.F, "pbRecall_Click", App.F.pbRecall, EventArgs.Empty)
         Assert.Equal(200, App.UI(Function() App.F.state.curState.CVal))
         Assert.True(App.Received("CP200;"))
-        App.UI(Sub() Box(1).Focus())
+        App.UI(Sub() App.Box(1).Focus())
         App.Call_(App.F, "pbClear_Click", App.F.pbClear, EventArgs.Empty)
-        Assert.Equal("", App.UI(Function() Box(1).Text))
+        Assert.Equal("", App.UI(Function() App.Box(1).Text))
         Assert.True(String.IsNullOrEmpty(App.UI(Function() App.F.state.memory(1).txt)))
     End Sub
 
     <Fact>
     Public Sub Close_goes_to_band_0_saves_the_memories_and_a_restart_reads_them()
         App.Press(App.F.pbBandE)
-        Type(0, "kept")
+        App.Type(0, "kept")
         App.Call_(App.F, "pbStore_Click", App.F.pbStore, EventArgs.Empty)
         App.ClearLog()
         App.Call_(App.F, "btnClose_Click", App.F.btnClose, EventArgs.Empty)
@@ -49,6 +38,6 @@ Public Class MemoryTests
         Assert.Null(App.UI(Function() App.F.state.memory(0)))
         App.Press(App.F.pbBandE)
         Assert.Equal("kept", App.UI(Function() App.F.state.memory(0).txt))
-        Assert.Equal("kept", App.UI(Function() Box(0).Text))
+        Assert.Equal("kept", App.UI(Function() App.Box(0).Text))
     End Sub
 End Class

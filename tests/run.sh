@@ -9,8 +9,11 @@ export MONO_REGISTRY_PATH=$root/run/test-registry DEVICE_DIR=$root/run/test-devi
 export LD_PRELOAD=$root/stubs/libptyioctl.so LD_LIBRARY_PATH=$root/src/bin/Release/net48
 rm -rf "$MONO_REGISTRY_PATH" "$DEVICE_DIR"
 mkdir -p "$DEVICE_DIR"
+runner=${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net452
+# The program keeps its memories beside the start program, here the runner: each run starts with none.
+rm -f "$runner/memories.txt"
 cd "$root/tests/bin/Release/net48"
-xvfb-run -a -s "-screen 0 1024x768x24" mono "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net452/xunit.console.exe" Tests.dll -parallel none -noappdomain "$@" | tee "$root/run/tests.out"
+xvfb-run -a -s "-screen 0 1024x768x24" mono "$runner/xunit.console.exe" Tests.dll -parallel none -noappdomain "$@" | tee "$root/run/tests.out"
 status=${PIPESTATUS[0]}
 # The runner's totals as the plain closing line: N passed, N failed.
 sed -n 's/.*Total: \([0-9]*\), Errors: \([0-9]*\), Failed: \([0-9]*\), Skipped: \([0-9]*\).*/\1 \2 \3 \4/p' "$root/run/tests.out" |

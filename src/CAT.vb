@@ -73,13 +73,15 @@ Public Class CAT
                             Case 1
                                 CP(number)
                             Case 2
-                                RA(number)
+                                ' Typed in dB as the device answers it: "RA12" is index 2.
+                                RA(number \ 6)
                             Case 3
                                 PA(number)
                             Case 4
                                 BN(number)
                             Case 5
-                                AN(number)
+                                ' Typed as the antenna's number: "AN1" is index 0.
+                                AN(number - 1)
                         End Select
                     End If
                 Else    '>puede ser BU;/BD;
@@ -317,7 +319,7 @@ Public Class CAT
         Dim bError As Boolean = False
         Select Case Left(res, 2)
             Case "FA"
-                If Not (Integer.TryParse(Mid(res, 3, 11), fr)) Then bError = False
+                If Not (Integer.TryParse(Mid(res, 3, 11), fr)) Then bError = True
             Case Else
                 bError = True
         End Select
@@ -373,6 +375,7 @@ Public Class CAT
             Case -1             'pido el valor
             Case Else           'valor no válido
                 MsgBox("Error. Attenuator value=" & att.ToString)
+                Return ""
         End Select
 
         If att = -1 Then
@@ -384,8 +387,11 @@ Public Class CAT
         sendCmdEnd()
         If (att > -1) Then Return ""                       'salgo xq no he pdo get el val
 
-        ' Reads straight away, without the 200 ms wait used by the other queries.
-        Dim res As String = getCmd()
+        Dim res As String
+        For i As Integer = 0 To 3   '-> 4 x 50ms para darle más sync, retardo a la transm y al Rx
+            Thread.Sleep(50)
+        Next
+        res = getCmd()
 
         Dim bError As Boolean = False
         Select Case res

@@ -71,13 +71,15 @@ Public Class TablesTests
     <Fact>
     Public Sub sendStringCmd_takes_settings_and_BU_BD_and_ignores_what_does_not_parse()
         App.ClearLog()
-        App.UI(Sub()
-                   For Each c As String In {"cp12x", "zz1", "fa7000000", "BU", "BD;", "BUX"}
-                       App.F.state.cat1.sendStringCmd(c)
-                   Next
-               End Sub)
+        Dim said As List(Of String) = App.Answering(Sub()
+                                                        For Each c As String In {"cp12x", "zz1", "fa7000000", "an1", "ra12", "BU", "BD;", "BUX", "RA24"}
+                                                            App.F.state.cat1.sendStringCmd(c)
+                                                        Next
+                                                    End Sub)
         Assert.True(App.Received("BD;"))
-        Assert.Equal({"FA00007000000;", "BU;", "BD;"}, App.Commands().ToArray())
+        ' An attenuation the device lacks is refused, and nothing is sent for it.
+        Assert.Equal({"Error. Attenuator value=4"}, said.ToArray())
+        Assert.Equal({"FA00007000000;", "AN1;", "RA12;", "BU;", "BD;"}, App.Commands().ToArray())
     End Sub
 
     <Fact>

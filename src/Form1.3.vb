@@ -195,7 +195,7 @@ Partial Public Class Form1
                     iCap = CType(((freq - 5000000) / (9000000 - 5000000) * 511), Integer)
                 ElseIf freq < 15000000 Then
                     iBand = 4
-                    iCap = CType(((freq - 9000000) / (20000000 - 9000000) * 511), Integer)
+                    iCap = CType(((freq - 9000000) / (15000000 - 9000000) * 511), Integer)
                 ElseIf freq < 30000000 Then
                     iBand = 5
                     iCap = CType(((freq - 15000000) / (30000000 - 15000000) * 511), Integer)
@@ -209,7 +209,7 @@ Partial Public Class Form1
                 For iFound = 0 To tblFr.Length - 1
                     If tblFr(iFound)(tblFr(iFound).Length - 1)(1) >= freq Then Exit For
                 Next
-                If (iFound >= tblFr.Length - 1) Then
+                If (iFound > tblFr.Length - 1) Then
                     iFound = tblFr.Length - 1
                     iBand = iFound + 1
                     iCap = 0
@@ -253,6 +253,7 @@ Partial Public Class Form1
 
                 state.curState.setC(iCap, True)
                 lblFr.Text = String.Format(us, "{0:##.##0 MHz}", freq / 1000000)
+                b = True
             Catch ex As Exception
                 dlg_Log.logfile(ex, "")
                 bError = True
@@ -270,7 +271,7 @@ Salir:
             ' The busy flag is cleared on every exit path, including errors.
             enUsoBtn = False
         End Try
-        Return True
+        Return b
 
     End Function
     ''' <summary>

@@ -104,4 +104,31 @@ Public Class TablesTests
         Assert.Equal(6, App.Band())
         Assert.Equal(0, App.CVal())
     End Sub
+
+    <Fact>
+    Public Sub With_tables_missing_set_frequency_takes_the_last_band_loaded_or_fixed_ranges_up_to_30_MHz()
+        Dim empty As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "no_tables" & Now.Ticks)).FullName
+        Dim r As Object() = App.UI(Function()
+                                       Dim was As String = Directory.GetCurrentDirectory(), tables As Decimal()()() = Form1.tblFr
+                                       App.F.Timer1.Stop()
+                                       Try
+                                           ' getNomPath finds no table in the start folder's subfolders.
+                                           Directory.SetCurrentDirectory(empty)
+                                           ' Band F's table missing: in band E, the last one loaded, C comes from its table.
+                                           Form1.tblFr = tables.Take(5).ToArray()
+                                           App.F.SetFrOLD(20000)
+                                           Dim shown As String = App.F.getFr(App.F.state.curState.CVal, 5)
+                                           Form1.tblFr = tables.Take(4).ToArray()
+                                           Return New Object() {shown, App.F.SetFrOLD(12000), App.F.state.cur_iBand, App.F.state.curState.CVal, App.F.SetFrOLD(40000)}
+                                       Finally
+                                           Directory.SetCurrentDirectory(was)
+                                           Form1.tblFr = tables
+                                           Form1.bError = False
+                                           App.F.tmr1Start()
+                                       End Try
+                                   End Function)
+        Assert.InRange(Double.Parse(CStr(r(0)).Split(" "c)(0), CultureInfo.InvariantCulture), 19.9, 20.1)
+        ' 12 MHz lies halfway through band 4's 9 to 15 MHz.
+        Assert.Equal({True, 4, 256, False}, r.Skip(1).ToArray())
+    End Sub
 End Class

@@ -302,6 +302,8 @@ Partial Public Class Form1
                 bError = True
             End If
         Catch ex As Exception
+            dlg_Log.logfile(ex, "")
+            MsgBox("Error while writting tables.")
             desconectarDummy2()
             bError = True
         Finally

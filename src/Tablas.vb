@@ -50,6 +50,7 @@ Public Class Tablas
             Dim fs = New FileStream(Form1.getNomPath(nom), FileMode.Open, FileAccess.Read)
             Dim sr As New StreamReader(fs)
             Dim strTabla As String = sr.ReadToEnd()
+            sr.Close()
             ' Lines must end in CR LF. With bare LF endings the file reads as one line whose
             ' second field fails to parse.
             Dim lns() As String = Split(strTabla, vbNewLine)
@@ -75,15 +76,8 @@ Public Class Tablas
                     ' Only digits and a '.' decimal point are accepted; a sign, exponent or
                     ' thousands separator makes the line skip.
                     If Double.TryParse(sPair(1), NumberStyles.AllowDecimalPoint, us, val2) Then
-                        ' Scaled by 1000 and floored: "12.3456" gives 12345. A result above
-                        ' 65535 throws on the UInt16 store and fails the file.
-                        val2 *= 1000
-                        val2 = Math.Floor(val2)
-                        C(numFile)(i) = val1
-                        Fr(numFile)(i) = Math.Round(val2)
-                        i += 1
-                        ' Shown as soon as the 64th value is stored. Yes keeps those 64, No
-                        ' fails the load.
+                        ' Shown when a 65th value is found. Yes keeps the first 64, No fails the
+                        ' load.
                         If i > maxNLn - 1 Then
                             Dim resp As DialogResult = MsgBox( _
                                 String.Format("More than " & maxNLn.ToString() & " lines (maximum allowed) in File={0}. " & vbNewLine & "Further lines will be ignored. Continue?", nom, lin), _
@@ -91,6 +85,13 @@ Public Class Tablas
                             If resp = Windows.Forms.DialogResult.No Then Return False
                             Exit For
                         End If
+                        ' Scaled by 1000 and floored: "12.3456" gives 12345. A result above
+                        ' 65535 throws on the UInt16 store and fails the file.
+                        val2 *= 1000
+                        val2 = Math.Floor(val2)
+                        C(numFile)(i) = val1
+                        Fr(numFile)(i) = Math.Round(val2)
+                        i += 1
                     End If
                 End If
             Next
@@ -245,7 +246,7 @@ Public Class Tablas
                                 End If
                                 strlog.Append("Wr.tables (7). nTabla=" & nTabla & " i=" & i & vbNewLine)
 
-                                If rs.Read(rtaByte) = 0 Then Exit Function
+                                If rs.Read(rtaByte) = 0 Then nErr = 20 : Exit Function
                                 If rtaByte(0) <> 2 Then
                                     If bTrace Then Trace.WriteLine("error")
                                     nErr = 1007
@@ -306,7 +307,7 @@ Public Class Tablas
                                 Exit Function
                             End If
 
-                            If rs.Read(rtaByte) = 0 Then Exit Function
+                            If rs.Read(rtaByte) = 0 Then nErr = 21 : Exit Function
                             If rtaByte(0) <> 2 Then
                                 If bTrace Then Trace.WriteLine("error")
                                 nErr = 1011
@@ -387,6 +388,11 @@ Public Class Tablas
                     strlog.Append("Wr.tables (19). nTabla=" & nTabla & " i=" & i & vbNewLine)
                     Dim frVal As Integer = val(0) * 256 + val(1)
                     If bTrace Then Trace.Write(frVal.ToString() + vbNewLine)
+                    ' Each word read back must be the one written.
+                    If cVal <> C(nTabla)(i - 1) OrElse frVal <> Fr(nTabla)(i - 1) Then
+                        nErr = 22
+                        Exit Function
+                    End If
 
                     If pos(2) + 2 < 256 Then
                         pos(2) += 2
@@ -414,6 +420,7 @@ Public Class Tablas
             bRes = True
         Catch ex As Exception
             dlg_Log.logfile(ex, "err in 'grabar2()'")
+            nErr = 23
         Finally
             ' Runs on every exit, including each Exit Function: the log is written, the
             ' progress window closed and nErr copied to o1.

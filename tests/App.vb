@@ -145,6 +145,24 @@ Public Class App
     End Function
 
     ''' <summary>
+    ''' Answering a with a bad memory cell in the stand-in; then the stand-in starts again, as after
+    ''' its power is turned off, and so does the front panel, which an error closes.
+    ''' </summary>
+    Public Shared Function WithFaultyDevice(a As Action, ParamArray results As DialogResult()) As List(Of String)
+        File.WriteAllText(Path.Combine(DeviceDir, "faulty"), "")
+        Try
+            Return Answering(a, results)
+        Finally
+            File.Delete(Path.Combine(DeviceDir, "faulty"))
+            StopDevice()
+            StartDevice()
+            If UI(Function() Application.OpenForms.OfType(Of Form1)().Any()) Then Answering(Sub() CloseForm())
+            Form1.bError = False
+            OpenForm()
+        End Try
+    End Function
+
+    ''' <summary>
     ''' Calls a member that the program keeps private (an event handler, a table).
     ''' </summary>
     Public Shared Function Call_(o As Object, name As String, ParamArray args As Object()) As Object

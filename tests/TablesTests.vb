@@ -26,6 +26,10 @@ Public Class TablesTests
             Next
             Assert.Equal(page, m.Skip((120 + k) * 256).Take(256).ToArray())
         Next
+        ' A word that reads back other than written fails the write.
+        said = App.WithFaultyDevice(Sub() App.F.grabarTablas(), DialogResult.Yes, DialogResult.OK)
+        Assert.Contains("Error while writting tables.", said)
+        Assert.DoesNotContain("Write tables succeeded.", said)
     End Sub
 
     <Fact>
@@ -34,6 +38,8 @@ Public Class TablesTests
                           "300" & vbTab & "x" & vbCrLf & "200" & vbTab & "2.5" & vbCrLf)
         Dim t As Tablas = App.UI(Function() New Tablas(App.F, 120))
         Assert.True(CBool(App.Call_(t, "open_and_getTable", 0, "parse_case.txt")))
+        ' The file is closed once read.
+        File.WriteAllText(Path.Combine("tables", "parse_case.txt"), "")
         Assert.Equal({500US, 200US, 0US}, DirectCast(App.Field(t, "C"), UInt16()())(0).Take(3).ToArray())
         Assert.Equal({1500US, 2500US, 0US}, DirectCast(App.Field(t, "Fr"), UInt16()())(0).Take(3).ToArray())
     End Sub

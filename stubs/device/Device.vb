@@ -14,7 +14,8 @@ Module Device
     Dim pa As Integer = 0, an As Integer = 1, cs As Integer = 2, i2c As String = "5"
 
     ' Arguments: the port name the program will find, and a folder for commands.log, memory.bin
-    ' and the flag file ptt (transmitting while it exists).
+    ' and the flag files ptt (transmitting while it exists) and faulty (a bad memory cell while it
+    ' exists).
     Sub Main(args As String())
         dir = args(1)
         Directory.CreateDirectory(dir)
@@ -96,11 +97,13 @@ Module Device
         File.WriteAllBytes(Path.Combine(dir, "memory.bin"), mem)
     End Sub
 
-    ' Stores the next 64 bytes received from address a on.
+    ' Stores the next 64 bytes received from address a on; a bad cell keeps the second one's lowest
+    ' bit flipped.
     Sub takeBlock(a As Integer)
         For i As Integer = 0 To 63
             mem((a + i) And &HFFFF) = readByte()
         Next
+        If File.Exists(Path.Combine(dir, "faulty")) Then mem((a + 1) And &HFFFF) = mem((a + 1) And &HFFFF) Xor CByte(1)
     End Sub
 
     ' Answers the two bytes stored at address a.

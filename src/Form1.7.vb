@@ -184,6 +184,7 @@ Partial Public Class Form1
     Public Sub reprogram()
 
         Dim sbLog As New StringBuilder(10000)
+        Dim salva_state As estado = Nothing
         Try
             ' 1- comprobar reprogramado
             Dim MDBfile As String = Application.StartupPath & "\pics.mdb"
@@ -219,8 +220,8 @@ Partial Public Class Form1
                 EnableDisableBtns(False)
 
                 ' From here on, state stays Nothing while the device is being reprogrammed. The
-                ' saved copy is put back on every exit below.
-                Dim salva_state As estado = state
+                ' saved copy is put back on every exit below, an error's too.
+                salva_state = state
                 state = Nothing
                 enUsoBtn = False
                 ' DEJAR DE HACER POLL PARA NO INTERFERIR:
@@ -240,7 +241,7 @@ Partial Public Class Form1
                 'Poner en modo reprogramacion al Hardware:
                 Threading.Thread.Sleep(200)
                 Application.DoEvents()
-                If usb.IsOpen AndAlso state IsNot Nothing AndAlso state.cat1 IsNot Nothing Then state.cat1.getCmd(False, True)
+                If usb.IsOpen AndAlso salva_state.cat1 IsNot Nothing Then salva_state.cat1.getCmd(False, True)
                 Dim bCompleta As Boolean = False
                 Dim bytEnvioUSB(0) As Byte
                 ' This uses the saved copy because state is Nothing at this point.
@@ -313,6 +314,7 @@ Partial Public Class Form1
             End If
 
         Catch ex As Exception
+            If salva_state IsNot Nothing Then state = salva_state
             dlg_Log.logfile(ex, "")
             MessageBox.Show(ex.ToString)
         Finally
@@ -334,7 +336,7 @@ Partial Public Class Form1
 
     End Function
     ''' <summary>
-    ''' Exceptions from grabaPaquetes2 are swallowed, and the caller only sees grbp.resultado.
+    ''' Exceptions from grabaPaquetes2 are logged, and the caller only sees grbp.resultado.
     ''' Progress goes to the shared instance mi, not necessarily Me.
     ''' </summary>
     Public Function grabaPaquetes(ByVal ini As String, ByVal fin As String, ByVal esEEPROM As Boolean, ByVal rdwr As Integer, ByVal datos As String, ByVal REPROGRAMAR As Boolean) As Boolean
@@ -346,7 +348,8 @@ Partial Public Class Form1
             End With
             grabaPaquetes2(grbp)
 
-        Catch
+        Catch ex As Exception
+            dlg_Log.logfile(ex, "")
         Finally
         End Try
         Return grbp.resultado

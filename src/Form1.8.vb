@@ -102,8 +102,9 @@ Partial Public Class Form1
 
             Dim dirUlt = ds.Tables(0).Rows.Count()
             dirUlt = Integer.Parse(ds.Tables(0).Rows(dirUlt - 1).Item(0), NumberStyles.HexNumber)
-            ' Default limit: the last hex row address plus 15.
+            ' Default limits: the last hex row address plus 15.
             cm = dirUlt + 15
+            cmi = cm
             ' When the last row is at 300008, the limits cm and cmi come from earlier rows. Any
             ' parse failure leaves the defaults in place.
             If Hex(dirUlt) = "300008" Then

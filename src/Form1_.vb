@@ -29,6 +29,7 @@ Partial Public Class Form1
     End Class
 
     Public Sub fileOpen(fs As System.IO.FileStream)
+        Dim firstErrorMsg As String = ""
 
         Try
             ' The whole file is read at once and decoded as ASCII; text under 4 characters is
@@ -53,7 +54,6 @@ Partial Public Class Form1
             Dim firstAddr As String = ""
             Dim value As String = ""
             Dim eofFound As Boolean = False
-            Dim firstErrorMsg As String = ""
             Dim linMsg As String = ""
             nuevoPic.initCero = True
             For m = 0 To l.Length - 1
@@ -200,6 +200,9 @@ buclePpal2: If m < nuevoPic.dir.Length Then GoTo Loop4
         Catch ex As Exception
             Dim msg As String = ex.ToString
             Dim msg2 As String = msg
+            dlg_Log.logfile(ex, "")
+            ' Shown unless a line's message was.
+            If firstErrorMsg = "" Then MsgBox(msg)
         End Try
     End Sub
     ''' <summary>

@@ -42,6 +42,11 @@ Public Class FirmwareTests
         App.UI(Sub() App.F.deviceChanged())
         Assert.True(App.UI(Function() App.F.bIsConnected))
         Thread.Sleep(2500)
+        ' A byte that reads back other than written fails the update.
+        Assert.Empty(Opened(HexFile(Rec(&H2000, 0, data))))
+        said = App.WithFaultyDevice(Sub() App.F.reprogram(), DialogResult.Yes, DialogResult.OK)
+        Assert.Contains("Update has failed.", said)
+        Assert.DoesNotContain("UPDATE SUCCEEDED.", said)
     End Sub
 
     <Fact>
@@ -51,6 +56,8 @@ Public Class FirmwareTests
         Dim bad As String = Rec(&H2000, 0, 1, 2)
         bad = bad.Substring(0, bad.Length - 2) & "00"
         Assert.StartsWith("Checksum error", Opened(HexFile(bad, Rec(0, 1))).Single())
+        ' A file with no data is reported.
+        Assert.Single(Opened(HexFile(Rec(0, 1))))
     End Sub
 
     <Fact>

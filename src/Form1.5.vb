@@ -77,6 +77,7 @@ Partial Public Class Form1
 
             If e.KeyCode = Keys.F4 AndAlso e.Modifiers = Keys.Alt Then
                 Me.Close()
+                Exit Sub
             ElseIf e.Modifiers = Keys.Alt AndAlso e.KeyCode = Keys.Space Then
                 If Not bCtrlBox Then
                     bCtrlBox = Not bCtrlBox
@@ -165,19 +166,23 @@ Partial Public Class Form1
                                 Application.DoEvents()
                                 Thread.Sleep(250)
                             Next
-                            If Len(I2CAdd) = 0 Then Exit Sub
+                            If Len(I2CAdd) = 0 Then tmr1Start() : Exit Sub
                             dlg2.bDspMsg = False
                             dlg2.setAddresses(I2CAdd, Me)
                             dlg2.bDspMsg = True
                             dlg2.ShowDialog()
+                            dlg2.Dispose()
                             tmr1Start()
                         End If
                     End If
                 Catch ex As Exception
+                    dlg_Log.logfile(ex, "")
+                    tmr1Start()
                 End Try
             ElseIf e.KeyCode = Keys.F6 Then
                 Dim dlg2 As dlg_Log = New dlg_Log
                 dlg2.ShowDialog()
+                dlg2.Dispose()
             ElseIf e.KeyCode = Keys.F7 Then
                 If e.Modifiers = Keys.Alt Then
 

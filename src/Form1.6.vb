@@ -210,8 +210,8 @@ Partial Public Class Form1
     Public Sub dspAll() 're-display frequency on dials and controls on keypress
         ' Static nesting counter: a dspAll reached while a redraw is in progress returns at once.
         Static bb As Integer = 0
+        If bb <> 0 Then Return
         Try
-            If bb <> 0 Then Return
             ' Called from other threads, so the work is marshalled to the UI thread.
             If Me.InvokeRequired Then
                 Dim oo As New delDSPall(AddressOf dspAll)
@@ -230,10 +230,13 @@ Partial Public Class Form1
         Catch ex As Exception
             dlg_Log.logfile(ex, "")
         Finally
-            ' The form size is forced back to the background bitmap after every redraw attempt.
-            Me.Width = My.Resources.Background.Width
-            Me.Height = My.Resources.Background.Height
-            If bb > 0 Then bb -= 1 Else bb = 0
+            ' The form size is forced back to the background bitmap after every redraw attempt, on
+            ' the UI thread.
+            If Not Me.InvokeRequired Then
+                Me.Width = My.Resources.Background.Width
+                Me.Height = My.Resources.Background.Height
+                If bb > 0 Then bb -= 1 Else bb = 0
+            End If
         End Try
     End Sub
     Public Sub dspButtons() 'bitmap for the buttons
@@ -485,6 +488,7 @@ Partial Public Class Form1
             ' The base handler runs for every message, even after Close or an error above.
             MyBase.WndProc(m)
         Catch ex As Exception
+            dlg_Log.logfile(ex, "")
         End Try
     End Sub
 

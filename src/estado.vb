@@ -56,7 +56,8 @@ Public Class estado
             frm1 = frm_
             If cat1 IsNot Nothing Then
                 If frm1.conectar(False, True) Then
-                    cat1.CP(Form1.tblIniFin(frm.state.cur_iBand)(0))
+                    ' Band i has row i-1; band 0, which has none, takes row 0.
+                    cat1.CP(Form1.tblIniFin(Math.Max(frm.state.cur_iBand - 1, 0))(0))
                 End If
             End If
         End Set

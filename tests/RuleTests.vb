@@ -19,6 +19,26 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub Assigning_the_form_sends_the_current_bands_first_capacitor()
+        App.Press(App.F.pbBandF)
+        App.ClearLog()
+        App.UI(Sub() App.F.state.frm = App.F)
+        Assert.True(App.Received("CP" & CInt(Form1.tblIniFin(5)(0)).ToString("000") & ";"))
+    End Sub
+
+    <Fact>
+    Public Sub dspAll_from_another_thread_redraws_on_the_UI_thread()
+        Dim f As Form1 = App.F
+        ' Windows Forms refuses a control's use from a thread other than its own.
+        Control.CheckForIllegalCrossThreadCalls = True
+        Try
+            f.dspAll()
+        Finally
+            Control.CheckForIllegalCrossThreadCalls = False
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub getCmd_gives_PTT_its_last_reply_and_keeps_the_others_for_the_next_read()
         Dim r As String() = App.UI(Function()
                                        Dim f As Form1 = App.F

@@ -139,6 +139,8 @@ Public Class RemoteServer
     End Sub
 
     Private Sub srv_err(ByVal ex As Exception, ByVal sErr As String) Handles srv.err
+        ' Raised on the server's socket thread, as its other events are.
+        If tbMsg.InvokeRequired Then Me.Invoke(New Action(Of Exception, String)(AddressOf srv_err), ex, sErr) : Return
         RaiseEvent err(ex, sErr)
 
         ' Exception text is appended without the line limit.

@@ -81,6 +81,14 @@ Public Class RemoteTests
         End Using
         Assert.True(App.Received("CP123;"))
         Assert.Equal({"RA06;", "PA1;", "AN2;", "CP123;"}, App.Commands().ToArray())
+        ' A failure of the listening socket is shown in the window.
+        Control.CheckForIllegalCrossThreadCalls = True
+        Try
+            DirectCast(App.Field(App.Field(srv, "_srv"), "listener"), TcpListener).Stop()
+            Assert.True(App.WaitFor(Function() App.UI(Function() srv.tbMsg.Text).Contains("SocketException"), 3000))
+        Finally
+            Control.CheckForIllegalCrossThreadCalls = False
+        End Try
         App.UI(Sub() srv.Close())
         App.UI(Sub() App.F.tmr1Start())
     End Sub

@@ -35,11 +35,9 @@ Public Class dlg_Log
         Try
             ' FileMode.Create replaces the whole file with the box contents, so text removed or
             ' cleared in the box is gone from the file.
-            Dim s As New FileStream(path, FileMode.Create, FileAccess.Write, FileShare.Read)
-            Dim sr As New StreamWriter(s)
-            sr.Write(Me.TextBox1.Text)
-            sr.Close()
-            s.Close()
+            Using s As New FileStream(path, FileMode.Create, FileAccess.Write, FileShare.Read), sr As New StreamWriter(s)
+                sr.Write(Me.TextBox1.Text)
+            End Using
         Catch ex As Exception
             System.Windows.Forms.MessageBox.Show(ex.ToString())
         End Try
@@ -82,19 +80,17 @@ Public Class dlg_Log
             ' dashes follow on that line.
             If Not File.Exists(path) Then
                 s = New FileStream(path, FileMode.OpenOrCreate, FileAccess.Write, FileShare.ReadWrite)
-                Dim sr As New StreamWriter(s)
-                sr.Write(Now.ToString())
-                sr.Close()
-                s.Close()
+                Using sr As New StreamWriter(s)
+                    sr.Write(Now.ToString())
+                End Using
             End If
             s = New FileStream(path, FileMode.Append, FileAccess.Write, FileShare.ReadWrite)
-            Dim ssr As New StreamWriter(s)
-            ssr.Write(sAux)
-            ssr.Close()
-            s.Close()
+            Using ssr As New StreamWriter(s)
+                ssr.Write(sAux)
+            End Using
         Catch q As Exception
             System.Windows.Forms.MessageBox.Show("Error while trying to write into logfile." & vbCrLf & q.ToString())
-            System.Windows.Forms.MessageBox.Show(ex.ToString(), "Cause:", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            If ex IsNot Nothing Then System.Windows.Forms.MessageBox.Show(ex.ToString(), "Cause:", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             autolog.Set()
         End Try
@@ -107,13 +103,13 @@ Public Class dlg_Log
     Public Sub dsp()
         Try
             ' OpenOrCreate makes an empty file if none exists; ReadWrite sharing lets logfile
-            ' append meanwhile. Read errors leave the box as it was.
-            Dim s As New FileStream(path, FileMode.OpenOrCreate, FileAccess.Read, FileShare.ReadWrite)
-            Dim sr As New StreamReader(s)
-            Me.TextBox1.Text = sr.ReadToEnd
-            sr.Close()
-            s.Close()
+            ' append meanwhile. Read errors leave the box as it was, and OK off so that the file is
+            ' not overwritten with it.
+            Using s As New FileStream(path, FileMode.OpenOrCreate, FileAccess.Read, FileShare.ReadWrite), sr As New StreamReader(s)
+                Me.TextBox1.Text = sr.ReadToEnd
+            End Using
         Catch ex As Exception
+            OK_Button.Enabled = False
         End Try
     End Sub
 

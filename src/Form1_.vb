@@ -352,6 +352,7 @@ buclePpal2: If m < nuevoPic.dir.Length Then GoTo Loop4
 
 
         cn = openConn()
+        If cn Is Nothing Then Return rs
         Dim cmd As New OleDbCommand
 
         ' Addresses are left-padded with zeros to 10 characters so text comparison in SQL follows
@@ -382,35 +383,38 @@ buclePpal2: If m < nuevoPic.dir.Length Then GoTo Loop4
         Dim dr As OleDbDataReader = cmd.ExecuteReader(CommandBehavior.CloseConnection)
 
         rs = False
-        Do While dr.Read()
-            rd = CInt(dr("Read"))
-            wr = CInt(dr("Write"))
+        Try
+            Do While dr.Read()
+                rd = CInt(dr("Read"))
+                wr = CInt(dr("Write"))
 
-            Addr1 = CStr(dr("Address"))
-            addr2 = CStr(dr("last_Address"))
-            extra1 = dr("extra")
-            If extra1 Is DBNull.Value Then
-                extra1 = ""
-            End If
-            extra = extra1
+                Addr1 = CStr(dr("Address"))
+                addr2 = CStr(dr("last_Address"))
+                extra1 = dr("extra")
+                If extra1 Is DBNull.Value Then
+                    extra1 = ""
+                End If
+                extra = extra1
 
-            If dr("zona") Is DBNull.Value Then
-                zona = ""
-            Else
-                zona = dr("zona")
-            End If
-            If dr("ID") Is DBNull.Value Then
-                devId = ""
-            Else
-                devId = dr("ID")
-            End If
+                If dr("zona") Is DBNull.Value Then
+                    zona = ""
+                Else
+                    zona = dr("zona")
+                End If
+                If dr("ID") Is DBNull.Value Then
+                    devId = ""
+                Else
+                    devId = dr("ID")
+                End If
 
-            rs = True
-            If nextFunct Then Exit Do
-        Loop
+                rs = True
+                If nextFunct Then Exit Do
+            Loop
 
-        dr.Close()
-        cn.Close()
+        Finally
+            dr.Close()
+            cn.Close()
+        End Try
         cn = Nothing
         Return rs
 

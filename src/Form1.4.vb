@@ -580,6 +580,7 @@ Partial Public Class Form1
         Else
             e.Graphics.DrawString("x" & vPaso(i).ToString, f, Brushes.White, New Point(5, 7))
         End If
+        f.Dispose()
     End Sub
     Private Sub MemBand_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles pbMem1.Paint, pbMem2.Paint, pbMem3.Paint, pbMem4.Paint, pbMem5.Paint
         '- - - - - - - - - - - - - - - - - - - - - - - - - - - - - - - - - -
@@ -590,6 +591,7 @@ Partial Public Class Form1
 
         Dim f As New Font("Arial", 10, FontStyle.Bold)
         e.Graphics.DrawString(n.ToString, f, Brushes.White, New Point(3, -2))
+        f.Dispose()
     End Sub
 
     Private Sub ctrKnob_MouseDown(sender As Object, e As MouseEventArgs) Handles ctrKnob.MouseDown

@@ -10,7 +10,6 @@ Imports System.Management
 Imports System.Threading
 Imports System.IO
 
-Imports SerialPortLib
 Imports System.Drawing.Drawing2D
 Imports System.Security.Cryptography
 

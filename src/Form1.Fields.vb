@@ -1,4 +1,3 @@
-Imports not_enuso = System.Windows.Forms
 Imports System.Media
 Imports System.Management
 Imports Microsoft.Win32

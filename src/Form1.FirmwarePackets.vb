@@ -2,7 +2,6 @@ Imports System.IO 'para io, ports, trayectorias
 Imports System.Threading
 Imports System.Threading.Thread
 Imports System.Management 'Para encontrar puerto USB CDC de arduino
-Imports System.Configuration.Install
 Imports System.Text
 Imports System.Runtime.InteropServices 'Para marshal.ptrtostringuni
 Imports Microsoft.VisualBasic.VBMath 'para usar randomize y rnd()

@@ -271,8 +271,8 @@ Partial Public Class Form1
         End If
 
         EnableDisableBtns(False)
-        Dim nVueltas As Integer = 120
-        Dim oTablas As New Tablas(Me, nVueltas)
+        Dim initialPos As Integer = 120
+        Dim oTablas As New Tablas(Me, initialPos)
 
         Try
             Me.Cursor = Cursors.WaitCursor
@@ -515,7 +515,7 @@ Partial Public Class Form1
         ts = New TimeSpan(Now.Ticks)
     End Sub
     Public Sub mouseWheel2(ByVal nVueltas As Integer)
-        Dim gva As Integer = 0
+        Dim nNotches As Integer = 0
 
         Try
             ' Positive input lowers C here, the opposite of Form1_MouseWheel.
@@ -524,14 +524,14 @@ Partial Public Class Form1
                     conectar(False)
                     ' 120 wheel units make one notch. CInt rounds half to even, so 180 gives 2 and
                     ' 60 gives 0, which is raised to the minimum of one step.
-                    gva = CInt(nVueltas / 120)
-                    If gva = 0 Then
-                        gva = 1
+                    nNotches = CInt(nVueltas / 120)
+                    If nNotches = 0 Then
+                        nNotches = 1
                     End If
                     If state.curState.CVal < minValCmouseWheel Then
                         minValCmouseWheel = state.curState.CVal
                     End If
-                    minValCmouseWheel -= (state.curState.Paso * gva)
+                    minValCmouseWheel -= (state.curState.Paso * nNotches)
                     state.curState.setC(minValCmouseWheel, True)
                     desconectarDummy()
                 Catch ex As Exception
@@ -540,14 +540,14 @@ Partial Public Class Form1
             ElseIf nVueltas < 0 Then
                 Try
                     conectar(False)
-                    gva = CInt((-nVueltas) / 120)
-                    If gva = 0 Then
-                        gva = 1
+                    nNotches = CInt((-nVueltas) / 120)
+                    If nNotches = 0 Then
+                        nNotches = 1
                     End If
                     If state.curState.CVal > maxValCmouseWheel Then
                         maxValCmouseWheel = state.curState.CVal
                     End If
-                    maxValCmouseWheel += (state.curState.Paso * gva)
+                    maxValCmouseWheel += (state.curState.Paso * nNotches)
                     state.curState.setC(maxValCmouseWheel, True)
                     desconectarDummy()
                 Catch ex As Exception
@@ -620,8 +620,8 @@ Partial Public Class Form1
             enUsoBtn = True
             b = True
             If bKnobDrag Then
-                Dim freq18 As Integer = IIf(e.Location.X < ctrKnob.Width / 2, 0, 1)         ' si puntero en mitad izda de pbKnob
-                Dim freq18bis As Integer = IIf(e.Location.Y < ctrKnob.Height / 2, 0, 1)     ' si puntero en mitad sup de pbKnob
+                Dim xHalf As Integer = IIf(e.Location.X < ctrKnob.Width / 2, 0, 1)         ' si puntero en mitad izda de pbKnob
+                Dim yHalf As Integer = IIf(e.Location.Y < ctrKnob.Height / 2, 0, 1)     ' si puntero en mitad sup de pbKnob
                 Dim vueltas As Integer = MousePosition.X - KnobPos.X                            ' número de vueltas a avanzar ó retroceder
                 Dim vueltas_h As Integer = MousePosition.Y - KnobPos.Y                          ' número de vueltas a avanzar ó retroceder
 
@@ -636,7 +636,7 @@ Partial Public Class Form1
                 ' clockwise always lowers CVal and turning counter-clockwise raises it. For
                 ' example, moving right in the top half and moving down in the right half both
                 ' subtract.
-                If freq18 = 0 AndAlso freq18bis = 0 Then
+                If xHalf = 0 AndAlso yHalf = 0 Then
                     If vueltas Then
                         state.curState.setC(state.curState.CVal - vueltas, True)
                         KnobPos.X += vueltas
@@ -645,7 +645,7 @@ Partial Public Class Form1
                         state.curState.setC(state.curState.CVal + vueltas_h, True)
                         KnobPos.Y += vueltas_h
                     End If
-                ElseIf freq18 = 0 Then
+                ElseIf xHalf = 0 Then
                     If vueltas Then
                         state.curState.setC(state.curState.CVal + vueltas, True)
                         KnobPos.X += vueltas
@@ -654,7 +654,7 @@ Partial Public Class Form1
                         state.curState.setC(state.curState.CVal + vueltas_h, True)
                         KnobPos.Y += vueltas_h
                     End If
-                ElseIf freq18bis = 0 Then
+                ElseIf yHalf = 0 Then
                     If vueltas Then
                         state.curState.setC(state.curState.CVal - vueltas, True)
                         KnobPos.X += vueltas

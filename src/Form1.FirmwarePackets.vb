@@ -123,7 +123,7 @@ Partial Public Class Form1
             buf.Append("iiniReprog=" & Hex(ch) & " " & "ifinReprog2=" & Hex(pmax) & vbCrLf)
             ' ci is overwritten here, so the dirUlt-based value above only matters until this
             ' point.
-            ci = DBT_DEVICEARRIVAL
+            ci = &H8000
 LOOP1:
             cSave = 0
             lsave = 64
@@ -340,19 +340,19 @@ LOOP5:
                         Stop
                     End If
                     Dim cads As Integer
-                    Dim fact As Double, rbav As String, rcv As String
+                    Dim fact As Double, hexB As String, hexC As String
                     fact = 100 / (pmax - ch)
-                    rbav = Hex(b)
-                    If Len(rbav) < 2 Then
-                        rbav = "0" & rbav
+                    hexB = Hex(b)
+                    If Len(hexB) < 2 Then
+                        hexB = "0" & hexB
                     End If
-                    rcv = Hex(c)
-                    If Len(rcv) < 2 Then rcv = "0" & rcv
-                    If Len(rcv) < 2 Then
-                        rcv = "0" & rcv
+                    hexC = Hex(c)
+                    If Len(hexC) < 2 Then hexC = "0" & hexC
+                    If Len(hexC) < 2 Then
+                        hexC = "0" & hexC
                     End If
-                    buf.Append("Updating...   address: " & rbav & rcv & vbCrLf)
-                    reprog.Text = "Updating...   address: " & rbav & rcv
+                    buf.Append("Updating...   address: " & hexB & hexC & vbCrLf)
+                    reprog.Text = "Updating...   address: " & hexB & hexC
                     Dim ttimmeoutLec As TimeSpan = New TimeSpan(Now.Ticks)
                     For cads = 0 To save.Length
                         Dim wr3() As Byte = {a, b, c} 'dirección inicial de los 3 bytes
@@ -363,10 +363,9 @@ LOOP5:
                         ' b=&H12, c=&H34 gives &H1234.
                         d = (a * 256 + b) * 256 + c
 
-                        ' The same constant &H8000 serves as the address limit here: reprogramming
-                        ' ends once the three-byte address reaches 0x8000. It is also the limit in
-                        ' ci and the page loop.
-                        If (((a * 256 + b) * 256) + c) >= DBT_DEVICEARRIVAL Then
+                        ' Reprogramming ends once the three-byte address reaches &H8000, the
+                        ' limit also set in ci and used by the page loop.
+                        If (((a * 256 + b) * 256) + c) >= &H8000 Then
                             'reprogramado hasta el final de lo programable
                             params.resultado = True
                             reprogramado = True
@@ -499,7 +498,7 @@ LOOP5:
                     ' dirfin passes ci.
                     dirini += 64
                     dirfin += 64
-                    If dirini >= DBT_DEVICEARRIVAL Then
+                    If dirini >= &H8000 Then
                         params.resultado = True
                         Return True
                     Else

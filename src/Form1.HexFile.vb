@@ -444,7 +444,7 @@ buclePpal2: If m < nuevoPic.dir.Length Then GoTo Loop4
 
 
     End Function
-    Private Sub TmrStart_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TmrFrm4.Tick
+    Private Sub TmrFrm4_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TmrFrm4.Tick
         Try
             ' Stopped first so the status form is shown only once.
             TmrFrm4.Stop()

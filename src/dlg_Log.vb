@@ -116,7 +116,7 @@ Public Class dlg_Log
     ''' <summary>
     ''' Display logfile on start
     ''' </summary>
-    Private Sub dlg_DspLogFile_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub dlg_Log_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         dsp()
     End Sub
 

@@ -283,7 +283,7 @@ fin:
     ''' Moves C to the clamped target. With step 1 it walks one unit at a time and sends each value.
     ''' The last value is always sent with the caller's sendCATcmd.
     ''' </summary>
-    Public Sub setC2(ByVal setCojb1 As setCObj)
+    Public Sub setC2(ByVal o As setCObj)
         Static bBussy As Boolean
         Static vALOld As Integer = -1
         Static iBandaOld As Integer = -1
@@ -292,8 +292,8 @@ fin:
         If bBussy Then
             Exit Sub
         End If
-        Dim val As Integer = setCojb1.val
-        Dim sendCATcmd As Boolean = setCojb1.sendCATcmd
+        Dim val As Integer = o.val
+        Dim sendCATcmd As Boolean = o.sendCATcmd
         Try
             bBussy = True
             Try

@@ -21,10 +21,10 @@ Public Class formDevStatus
     Private cnt As Integer = 0
     Private lbl2Loc As New Point(0, 0)
 
-    Private Sub Form4_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
+    Private Sub formDevStatus_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
     End Sub
 
-    Private Sub Form4_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub formDevStatus_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Label1.Text = "RENREVEL Preselector-CAT:"
         Label2.Text = lbltxt
         ' Centres on Form1, then raises the popup 125 pixels above its middle.

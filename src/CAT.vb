@@ -128,7 +128,6 @@ Public Class CAT
     Public Function xrj(Optional numPTT As Integer = -1) As String
         sCmd = "xr"
         If (Form1.bIsConnected = False) AndAlso (Form1.bCli = False) Then Return ""
-        sCmd = sCmd
         ' Forces the send even when the same command was sent last, so every poll reaches the
         ' device.
         verifyLastCmd = False
@@ -296,7 +295,7 @@ Public Class CAT
         sCmd = String.Format("FA{0:00000000000}", fr)
         sendCmd()
         sendCmdEnd()
-        Dim res As String = getCmd()
+        getCmd()
     End Sub
 
     Public Function FA(Optional fr As Double = -1) As String 'si entra, es una petición para saber de la que no me he enterado por serial con ENTER

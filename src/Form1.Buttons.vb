@@ -33,7 +33,7 @@ Partial Public Class Form1
                     ' The sender must be one of vpbBands. The index of the match selects both the
                     ' bitmap and the band, and index 0 is the bypass band.
                     For i = 0 To vpbBands.Length - 1
-                        If vpbBands(i).Name = DirectCast(sender, Windows.Forms.PictureBox).Name Then Exit For
+                        If vpbBands(i).Name = pBox.Name Then Exit For
                     Next
                     vpbBands(i).Image = bmpBtnBandOFF(i)
                     Dim oldStoredBand = state.cur_iBand
@@ -44,13 +44,13 @@ Partial Public Class Form1
                     state.bandas(state.cur_iBand).Ant = iLastAntenna(state.cur_iBand)
                 Case "pbAtt"
                     For i = 0 To vpbAtt.Length - 1
-                        If vpbAtt(i).Name = DirectCast(sender, Windows.Forms.PictureBox).Name Then Exit For
+                        If vpbAtt(i).Name = pBox.Name Then Exit For
                     Next
                     vpbAtt(i).Image = bmpBtnAttOFF(i)
                     state.bandas(state.cur_iBand).Att = i
                 Case "pbAnt"
                     For i = 0 To vpbAnt.Length - 1
-                        If vpbAnt(i).Name = DirectCast(sender, Windows.Forms.PictureBox).Name Then Exit For
+                        If vpbAnt(i).Name = pBox.Name Then Exit For
                     Next
                     vpbAnt(i).Image = bmpBtnAntOFF(i)
                     state.bandas(state.cur_iBand).Ant = i
@@ -72,7 +72,6 @@ Partial Public Class Form1
         End Try
     End Sub
     Private Sub pbBand_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles pbBandA.Click, pbBandB.Click, pbBandC.Click, pbBandD.Click, pbBandE.Click, pbBandF.Click, pbBandByPass.Click 'handles the event of a click on the buttons images
-        Static bb() As Integer = New Integer(0 To 1) {}
         ' Band buttons are ignored while the transceiver transmits.
         If bPTT Then Return
         Try
@@ -169,11 +168,9 @@ Partial Public Class Form1
         Try
             If state.cur_iBand = 0 Then Return
             Dim i As Integer
-            Dim aMem(0 To vpbMem.Length - 1) As Boolean
             For i = 0 To vpbMem.Length - 1
                 ' If no name matches, iCurMem keeps its previous slot.
                 If vpbMem(i).Name = DirectCast(sender, Windows.Forms.PictureBox).Name Then iCurMem = i
-                If state.memory(i) IsNot Nothing Then aMem(i) = True
             Next
             If bAllowStockMem Then
                 state.STOMem(iCurMem)
@@ -349,7 +346,6 @@ Partial Public Class Form1
         End Try
     End Sub
     Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer1.Tick
-        Static bb As Integer = 0
         Dim bup As Boolean = False
         Dim bdown As Boolean = False
         Try
@@ -385,7 +381,6 @@ Partial Public Class Form1
             If s1 = "PTT1" & ";" Then
                 If Not bPTT Then
                     bPTT = True
-                    bb = 0
                     oldBand = state.cur_iBand
                     oldCValue = state.curState.CVal
                     oldAttValue = state.curState.Att
@@ -403,10 +398,8 @@ Partial Public Class Form1
                     Me.Panel1.Refresh()
                 End If
             ElseIf s1 = "PTT0" & ";" Then
-                Dim oldBand2 = oldBand
                 If bPTT Then
                     EnableDisableBtns(True)
-                    bb += 1
                     Try
                         bPTT = False
                         enUsoBtn = False

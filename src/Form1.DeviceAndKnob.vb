@@ -286,8 +286,7 @@ Partial Public Class Form1
             enUsoBtn = False
             If oTablas.grabar(nErr) Then
                 Me.Cursor = Cursors.Default
-                Dim sAr As String = ""
-                MsgBox("Write tables succeeded." & sAr, MsgBoxStyle.Information)
+                MsgBox("Write tables succeeded.", MsgBoxStyle.Information)
                 ' Timer1 restarts only after a successful write; a failure closes the port
                 ' instead.
                 tmr1Start()
@@ -500,8 +499,6 @@ Partial Public Class Form1
     End Sub
 
     Private Sub Form1_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseWheel
-        Static minVal As Integer = 0
-
         Dim nVueltas As Integer
         ' Each wheel event moves exactly one Paso whatever the size of Delta; scrolling up raises
         ' CVal.
@@ -570,7 +567,7 @@ Partial Public Class Form1
         '- - - - - - - - - - - - - - - - - - - - - - - - - - - - - - - - - -
         Dim i As Integer
         For i = 0 To vpbStep.Length - 1
-            If (vpbStep(i).Name = DirectCast(sender, PictureBox).Name) Then Exit For
+            If (vpbStep(i).Name = pb.Name) Then Exit For
         Next
 
         Dim f As New Font("Arial", 10, FontStyle.Bold)

@@ -353,7 +353,6 @@ LOOP5:
                     End If
                     buf.Append("Updating...   address: " & hexB & hexC & vbCrLf)
                     reprog.Text = "Updating...   address: " & hexB & hexC
-                    Dim ttimmeoutLec As TimeSpan = New TimeSpan(Now.Ticks)
                     For cads = 0 To save.Length
                         Dim wr3() As Byte = {a, b, c} 'dirección inicial de los 3 bytes
                         If usb.Write(wr3) = 0 Then
@@ -404,7 +403,6 @@ LOOP5:
                                 Windows.Forms.Application.DoEvents()
                                 Dim cda() As Byte = {0}
                                 Dim lda As Integer = 0
-                                ttimmeoutLec = New TimeSpan(Now.Ticks)
                                 lda = usb.Read(cda)
                                 If lda <> cda.Length Then
                                     reprog.Close()
@@ -414,7 +412,6 @@ LOOP5:
                                     Return False
                                 End If
                                 Windows.Forms.Application.DoEvents()
-                                ttimmeoutLec = New TimeSpan(Now.Ticks)
                                 ' A byte read back that differs from the frame ends the loop
                                 ' without error once d is at or past cmi or cm. Below both, it is
                                 ' reported as a failure.
@@ -470,7 +467,6 @@ LOOP5:
                                 Continue For
                             End If
                             Dim rv8(0) As Byte
-                            ttimmeoutLec = New TimeSpan(Now.Ticks)
                             Windows.Forms.Application.DoEvents()
                             usb.Read(rv8)
                             ' The first pass must answer 2 and the second pass &H21. Any other

@@ -187,7 +187,6 @@ Partial Public Class Form1
         Dim salva_state As estado = Nothing
         Try
             ' 1- comprobar reprogramado
-            Dim MDBfile As String = Application.StartupPath & "\pics.mdb"
             ' INICIALIZO LA BARRA DE PROGRESO:
             progreso = New progress()
             ' The table's first row holds the lowest address as hex text. If the table is empty,
@@ -249,7 +248,6 @@ Partial Public Class Form1
                 sbLog.Append("Sent reprogm. cmd" & vbCrLf)
 
                 'Waiteo la respuesta del hardware --> modo reprogramcion
-                Dim tiempo1 As TimeSpan = New TimeSpan(Now.Ticks)
 
                 ' The device must answer with the single byte 10. Any other reply skips the update
                 ' and ends as "Update has failed."

@@ -23,13 +23,6 @@ Partial Public Class Form1
             Return bError1
         End Get
         Set(value As Boolean)
-            Try
-                Dim st As New StackTrace()
-                Dim sf As StackFrame = st.GetFrame(1)
-                Dim met As Reflection.MethodBase = sf.GetMethod()
-            Catch ex As Exception
-
-            End Try
             bError1 = value
         End Set
     End Property
@@ -105,7 +98,7 @@ Partial Public Class Form1
 
     Private Sub btnAbout_Click(sender As Object, e As EventArgs) Handles btnAbout.Click
         Dim f As New Form3
-        Dim dr As DialogResult = f.ShowDialog(Me)
+        f.ShowDialog(Me)
     End Sub
 
     Protected Overrides Sub OnResize(e As EventArgs)
@@ -332,13 +325,9 @@ Salir:
     Public Sub setFrTable()
         Try
             Dim i As Integer, j As Integer
-            Dim s As String = Application.ExecutablePath
-            Dim ss() As String = Split(s, "\")
             Dim iLine As Integer = 0
 
             For i = 0 To tblFrNoms.Length - 1
-                ss(ss.Length - 1) = tblFrNoms(i)
-                s = Join(ss, "\")
                 Dim st As New IO.FileStream(getNomPath(tblFrNoms(i)), IO.FileMode.Open, IO.FileAccess.Read)
                 Dim r As New IO.StreamReader(st)
                 Dim s0 As String = r.ReadToEnd()

@@ -46,14 +46,6 @@ Partial Public Class Form1
             Dim m As Integer
             nuevoPic.confPresent = False
             Dim l() As String = Split(txt, vbCrLf)
-            Dim r As String = ""
-            Dim s As String = ""
-            Dim t As String = ""
-            Dim u As String = ""
-            Dim addr As String = ""
-            Dim firstAddr As String = ""
-            Dim value As String = ""
-            Dim eofFound As Boolean = False
             Dim linMsg As String = ""
             nuevoPic.initCero = True
             For m = 0 To l.Length - 1
@@ -185,21 +177,9 @@ buclePpal2: If m < nuevoPic.dir.Length Then GoTo Loop4
                 Dim cnf As Integer = Integer.Parse(DT1.Rows(0)(0), NumberStyles.HexNumber)
             End If
 
-            Dim dT As Date = File.GetLastWriteTime(fs.Name)
-            Dim l1() As String = Split(fs.Name, "\")
-            Try
-
-
-            Catch ex As Exception
-                Dim msg As String = ex.ToString
-                Dim msg2 As String = msg
-
-            End Try
-
 
         Catch ex As Exception
             Dim msg As String = ex.ToString
-            Dim msg2 As String = msg
             dlg_Log.logfile(ex, "")
             ' Shown unless a line's message was.
             If firstErrorMsg = "" Then MsgBox(msg)
@@ -213,7 +193,6 @@ buclePpal2: If m < nuevoPic.dir.Length Then GoTo Loop4
     Sub fillRows(dr1() As Integer, val() As Integer, ind() As Integer, nuevaTabla As Boolean)
         Try
             Dim r, c, r2, c2, i, d As Integer
-            Dim Col1 As DataColumn
 
 
             If nuevaTabla Then
@@ -221,8 +200,6 @@ buclePpal2: If m < nuevoPic.dir.Length Then GoTo Loop4
                 DT1 = New DataTable
 
                 For c = 0 To 5
-
-                    Col1 = New DataColumn(c.ToString)
                     DT1.Columns.Add(New DataColumn(c.ToString, GetType(String)))
                 Next c
                 ds.Tables.Add(DT1)

@@ -71,10 +71,6 @@ Partial Public Class Form1
             Me.tbMemDummy.BackColor = Color.FromArgb(43, 43, 45)
             Me.tbMemDummy.ForeColor = Color.FromArgb(43, 43, 45)
 
-            Dim ts1 As TimeSpan = New TimeSpan(DateAndTime.Now.Ticks - ts.Ticks)
-            If ts1.TotalMilliseconds < 50 Then
-            End If
-
             If e.KeyCode = Keys.F4 AndAlso e.Modifiers = Keys.Alt Then
                 Me.Close()
                 Exit Sub
@@ -91,18 +87,16 @@ Partial Public Class Form1
             ' Right lowers the capacitance by one step and Left raises it. Any failure only sets
             ' bError, and the next key press closes the form.
             If e.KeyCode = Keys.Right Then
-                Dim ii1 As Integer = 1
                 Try
-                    state.curState.setC(CInt(state.curState.CVal - state.curState.Paso * ii1), True)
+                    state.curState.setC(state.curState.CVal - state.curState.Paso, True)
                 Catch ex As Exception
                     bError = True
                 End Try
                 e.Handled = True
                 ts = New TimeSpan(DateAndTime.Now.Ticks)
             ElseIf e.KeyCode = Keys.Left Then
-                Dim ii1 As Integer = 1
                 Try
-                    state.curState.setC(CInt(state.curState.CVal + state.curState.Paso * ii1), True)
+                    state.curState.setC(state.curState.CVal + state.curState.Paso, True)
                 Catch ex As Exception
                     bError = True
                 End Try
@@ -124,7 +118,7 @@ Partial Public Class Form1
                 End If
             ElseIf e.KeyCode = Keys.Down Then
                 If state.cur_iBand = 0 Then
-                    Me.curTab2 = 0
+                    curTab2 = 0
                     Exit Sub
                 End If
                 ' The Down key cycles curTab2 through 0, 15+n, 16+n and 17+n, where n is
@@ -142,7 +136,6 @@ Partial Public Class Form1
             ElseIf e.KeyCode = Keys.F5 OrElse e.KeyCode = Keys.W OrElse e.KeyCode = Keys.T Then
                 ' The timer is stopped while the tables are saved and restarted afterwards.
                 Timer1.Stop()
-                Dim ib As Integer = state.cur_iBand
                 grabarTablas()
                 tmr1Start()
             ElseIf e.KeyCode = Keys.F4 Then
@@ -336,7 +329,7 @@ Partial Public Class Form1
             ' frEnKHz is in kHz and FA is given the value times 1000. For example, 7100 kHz is
             ' sent as 7100000.
             state.cat1.FA(frEnKHz * 1000)
-            Dim f As String = state.cat1.FA(-1)
+            state.cat1.FA(-1)
             desconectarDummy()
             lblFr.Text = cb
             Dim v As String = ""
@@ -487,7 +480,7 @@ SetCFromCoord:
         Me.Close()
     End Sub
     Private Sub btnMinimize_Click(sender As System.Object, e As System.EventArgs) Handles btnMinimize.Click
-        MiDll.ShowWindow(Me.Handle, 2)
+        MiDll.ShowWindow(Me.Handle, SW_SHOWMINIMIZED)
         Me.FormBorderStyle = FormBorderStyle.Fixed3D
     End Sub
 
@@ -540,7 +533,7 @@ SetCFromCoord:
             Select Case Mid(sender.name, 1, 5)
                 Case "pbBan"
                     For j = 0 To vpbBands.Length - 1
-                        If vpbBands(j).Name = CType(sender, PictureBox).Name Then
+                        If vpbBands(j).Name = b.Name Then
                             Exit For
                         End If
                     Next
@@ -548,14 +541,14 @@ SetCFromCoord:
 
                 Case "pbAtt"
                     For j = 0 To vpbAtt.Length - 1
-                        If vpbAtt(j).Name = CType(sender, PictureBox).Name Then
+                        If vpbAtt(j).Name = b.Name Then
                             Exit For
                         End If
                     Next
                     vpbAtt(j).Image = Me.bmpBtnAttON(j)
                 Case "pbAnt"
                     For j = 0 To vpbAnt.Length - 1
-                        If vpbAnt(j).Name = CType(sender, PictureBox).Name Then
+                        If vpbAnt(j).Name = b.Name Then
                             Exit For
                         End If
                     Next

@@ -91,12 +91,12 @@ Partial Public Class Form1
     Const SW_SHOWMINIMIZED As Integer = 2
     Const SW_SHOWMAXIMIZED As Integer = 3
     Const WS_MINIMIZE As Integer = &H20000000
-    Dim tbMemDummy As alphablendtextboxvb
+    Dim tbMemDummy As AlphaBlendTextboxVB
 
     Public bmpFr As Bitmap
     Public bmpC As Bitmap
     Dim Panel2 As C_Panel
-    Dim tbMem1, tbMem2, tbMem3, tbMem4, tbMem5 As alphablendtextboxvb
+    Dim tbMem1, tbMem2, tbMem3, tbMem4, tbMem5 As AlphaBlendTextboxVB
 
     Dim DT1 As DataTable
 

@@ -44,9 +44,6 @@ Public Class Tablas
         Dim i As Integer
         Dim lin As Integer
         Try
-            Dim partsNomFile As String() = Split(Application.ExecutablePath, "\")
-            partsNomFile(partsNomFile.Length - 1) = nom
-            Dim nomfCsv As String = Join(partsNomFile, "\")
             Dim fs = New FileStream(Form1.getNomPath(nom), FileMode.Open, FileAccess.Read)
             Dim sr As New StreamReader(fs)
             Dim strTabla As String = sr.ReadToEnd()
@@ -122,7 +119,6 @@ Public Class Tablas
     End Function
 
     Public Function grabar(ByRef nErr As Integer) As Boolean
-        Dim t1 As New Thread(Function(a0) grabar2(a0))
         Dim o As New oGraba
         o.rs = Me.rs
         ' Runs on the caller's thread; the error code comes back through the oGraba.
@@ -202,7 +198,7 @@ Public Class Tablas
                 rs.Write(rtaByte)
                 rs.Write(pos)
 
-                For i As Integer = 0 To 63
+                For i As Integer = 0 To maxNLn - 1
                     ' Example: table 2, row 10 gives 138 * 100 / 384 = 35.9, stored as 36.
                     progreso.ProgressBar1.Value = (nTabla * maxNLn + i) * 100 / nEl
                     Dim buffer(1) As Byte

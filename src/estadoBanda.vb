@@ -166,7 +166,6 @@ out:
     ''' test or client mode, or on an exception. It is True for band 0.
     ''' </summary>
     Public Function verifyC_and_Dsp(Optional ByVal sendCATcmd As Boolean = True) As Boolean
-        Static bBussy As Integer = 257
         Dim bOk As Boolean
         Dim bRet As Boolean
         bOk = False

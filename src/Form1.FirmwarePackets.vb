@@ -347,7 +347,6 @@ LOOP5:
                         hexB = "0" & hexB
                     End If
                     hexC = Hex(c)
-                    If Len(hexC) < 2 Then hexC = "0" & hexC
                     If Len(hexC) < 2 Then
                         hexC = "0" & hexC
                     End If

@@ -179,10 +179,9 @@ buclePpal2: If m < nuevoPic.dir.Length Then GoTo Loop4
 
 
         Catch ex As Exception
-            Dim msg As String = ex.ToString
             dlg_Log.logfile(ex, "")
             ' Shown unless a line's message was.
-            If firstErrorMsg = "" Then MsgBox(msg)
+            If firstErrorMsg = "" Then MsgBox(ex.ToString)
         End Try
     End Sub
     ''' <summary>
